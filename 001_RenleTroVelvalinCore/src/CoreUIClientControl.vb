@@ -1,0 +1,181 @@
+Imports System.ServiceModel
+Imports System.Threading
+Imports RenleTro.Logger
+Imports RenleTro.Threading
+
+Public Class CoreUIClientControl : Inherits ThreadManager
+  Private Const INTERVAL_CONNECTED = 15000
+  Private Const INTERVAL_DISCONNECTED = 60000 \ 12 'Every 5 seconds
+
+  Private Const INTERVAL_UNSUBSCRIBE = 60000 * 60
+  Private Const INTERVAL_HISTORY = 60000 * 60 * 24
+
+  Private msRetryDelay As Integer = INTERVAL_DISCONNECTED
+  Private oRestartEvent As New ManualResetEvent(False)
+  Private oSubscribeEvent As ManualResetEvent
+  Private oUnsubscribeEvent As ManualResetEvent
+  Private oInstanceContext As InstanceContext
+  Private oUri As Uri
+  Private KrakenClient As CoreUIClient
+  Private sEndPointName As String
+  Private msSolarHeartbeat As String
+  Private oStationMaster As StationMaster
+  Private nLastErrCode As ErrorCode = ErrorCode.Success
+  Private sLastErrMsg As String = ""
+
+  Private dStartupTime As DateTime
+  Private dErrorTime As DateTime
+
+  Public Delegate Sub ConnectionStatusChangedDelegate(sender As Object, IsConnected As Boolean)
+  Public Event ConnectionStatusChanged As ConnectionStatusChangedDelegate
+
+  Public Overrides ReadOnly Property Name As String = "EntityClient"
+
+  ReadOnly Property IsConnected() As Boolean
+    Get
+      ' Only an open channel counts; a faulted, closed or released client reads as disconnected.
+      Return (KrakenClient IsNot Nothing AndAlso KrakenClient.State = CommunicationState.Opened)
+    End Get
+  End Property
+  Public Sub New(EndPointName As String)
+    sEndPointName = EndPointName
+    oSubscribeEvent = New ManualResetEvent(False)
+    oUnsubscribeEvent = New ManualResetEvent(False)
+    oInstanceContext = New InstanceContext(New CoreUICallbackHandler)
+    KrakenClient = New CoreUIClient(oInstanceContext, sEndPointName)
+  End Sub
+  Protected Sub Connect()
+  End Sub
+
+  ''' <summary>
+  ''' Returns an empty list, never Nothing, when disconnected or on failure.
+  ''' </summary>
+  Public Function GetAllStations() As List(Of StationInfo)
+    Try
+      If IsConnected Then
+        Return KrakenClient.GetAllStations
+      End If
+    Catch ex As Exception
+
+    End Try
+    Return New List(Of StationInfo)
+  End Function
+  Public Sub UpdateStationList()
+    Try
+      If IsConnected Then
+        Call KrakenClient.UpdateStationList()
+      End If
+    Catch ex As Exception
+
+    End Try
+  End Sub
+
+  ''' <summary>
+  ''' Returns Nothing, not an empty list, when disconnected or on failure.
+  ''' </summary>
+  Public Function GetServiceStatuses() As List(Of ServiceStatus)
+    Try
+      If IsConnected Then
+        Return KrakenClient.GetServiceStatuses
+      End If
+    Catch ex As Exception
+
+    End Try
+    Return Nothing
+  End Function
+
+  Protected Overrides Sub ThreadMain()
+    dStartupTime = DateTime.Now
+    dErrorTime = DateTime.Now.Subtract(New TimeSpan(0, 0, 10))
+    ' Any of these handles ends the wait early. The shutdown handle also ends the loop at the next
+    ' check.
+    Dim hWaitEvents = New WaitHandle() {oUnsubscribeEvent, oRestartEvent, ShutdownEvent}
+    Dim bShutdown As Boolean = False
+    Dim bConnected As Boolean = False
+    Dim nSleepTime = INTERVAL_DISCONNECTED
+    Dim oWatch As New Stopwatch
+    'Start the thread
+    msRetryDelay = 1
+    oWatch.Start()
+    Do
+      Try
+        If ShutdownEvent.WaitOne(100, False) Then
+          bShutdown = True
+          Exit Do
+        End If
+        ' Disconnect always sets this event, so a failed Subscribe also leads here and a fresh
+        ' client is built.
+        If oRestartEvent.WaitOne(0, False) Then
+          Disconnect()
+          ' Must follow Disconnect, which sets the event again.
+          oRestartEvent.Reset()
+          RaiseEvent ConnectionStatusChanged(Me, False)
+          KrakenClient = New CoreUIClient(oInstanceContext, sEndPointName)
+          oWatch = Stopwatch.StartNew
+        End If
+        If Not IsConnected Then
+          If bConnected Then
+            oWatch = Stopwatch.StartNew
+            RaiseEvent ConnectionStatusChanged(Me, False)
+            bConnected = False
+          End If
+          If oWatch.ElapsedMilliseconds > msRetryDelay Then
+            oWatch.Reset()
+            If Not Subscribe() Then
+              oWatch = Stopwatch.StartNew
+            Else
+              bConnected = True
+              RaiseEvent ConnectionStatusChanged(Me, True)
+            End If
+          End If
+        Else
+          nSleepTime = INTERVAL_CONNECTED
+        End If
+        Dim iResult = WaitHandle.WaitAny(hWaitEvents, nSleepTime, False)
+        ' 258 equals WaitHandle.WaitTimeout.
+        If iResult = 258 Then 'Time Wait expired
+          If IsConnected Then
+            ' Keep-alive call. An exception here is logged below and the loop keeps running.
+            KrakenClient.GetVersion()
+          End If
+        End If
+      Catch syscaught As Exception
+        AppLogger.LogMsg(LogLevel.Exception, "Entity Thread error", syscaught)
+      End Try
+    Loop While Not bShutdown
+    Disconnect()
+  End Sub
+  Private Function Subscribe() As Boolean
+    Try
+      KrakenClient.Subscribe()
+      Return True
+    Catch unsubyex As Exception
+      Disconnect()
+    End Try
+    Return False
+  End Function
+  ''' <summary>
+  ''' A faulted channel cannot be closed, only aborted. Unsubscribe runs only while the channel is
+  ''' open.
+  ''' </summary>
+  Private Sub Disconnect()
+    Try
+      If KrakenClient Is Nothing Then
+
+      ElseIf KrakenClient.State <> CommunicationState.Faulted Then
+        If IsConnected Then
+          KrakenClient.Unsubscribe()
+        End If
+        KrakenClient.Close()
+      Else
+        KrakenClient.Abort()
+      End If
+    Catch ex As Exception
+      KrakenClient.Abort()
+    Finally
+      KrakenClient = Nothing
+    End Try
+    ' Wakes the wait in ThreadMain at once so the next pass rebuilds the client.
+    oRestartEvent.Set()
+  End Sub
+End Class

@@ -1,0 +1,64 @@
+Partial Class FrmMain
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents mnuExit As ToolStripMenuItem
+    Friend WithEvents mnuSep1 As ToolStripSeparator
+    Friend WithEvents mnuOptions As ToolStripMenuItem
+    Friend WithEvents mnuTreeViewer As ToolStripMenuItem
+    Friend WithEvents cmsMenu As ContextMenuStrip
+    Friend WithEvents picNAPEX As PictureBox
+    Friend WithEvents lblLastTagTitle As Label
+    Friend WithEvents lblLastTagInfo As Label
+    Friend WithEvents ToolTip1 As ToolTip
+    Friend WithEvents PictureBox2 As PictureBox
+    Friend WithEvents lblPrinterStatus As Label
+    Friend WithEvents lblBarcodeStatus As Label
+    Friend WithEvents btnMenu As Button
+    Friend WithEvents PictureBox1 As PictureBox
+    Friend WithEvents lblInboundUnits As Label
+    Friend WithEvents lblPrevScanUnit As Label
+    Friend WithEvents btnCreateOutbound As Button
+    Friend WithEvents lblOutboundUnits As Label
+    Friend WithEvents btnEndProdRun As Button
+    Friend WithEvents TabControlMain As DevExpress.XtraTab.XtraTabControl
+    Friend WithEvents tbpInboundOutbound As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents tbpTreeViewer As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents tbpSummary As DevExpress.XtraTab.XtraTabPage
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents lblSummary As Label
+    Friend WithEvents lblCoreStatus As Label
+    Friend WithEvents Label9 As Label
+    Friend WithEvents dgvSummary As DataGridView
+    Friend WithEvents btnStartProductionRun As Button
+    Friend WithEvents lblProductionRun As Label
+    Friend WithEvents FieldName As DataGridViewTextBoxColumn
+    Friend WithEvents FieldValue As DataGridViewTextBoxColumn
+    Friend WithEvents Label1 As Label
+    Friend WithEvents tcInbound As DevExpress.XtraEditors.TileControl
+    Friend WithEvents tcOutbound As DevExpress.XtraEditors.TileControl
+    Friend WithEvents tgOutbound As DevExpress.XtraEditors.TileGroup
+    Friend WithEvents tgInbound As DevExpress.XtraEditors.TileGroup
+    Friend WithEvents lblCoreWaitWarning As Label
+    Friend WithEvents lblOutboundNone As Label
+    Friend WithEvents lblInboundNone As Label
+    Friend WithEvents txTicketNum As TextBox
+    Friend WithEvents cbOutputProcess As ComboBox
+    Friend WithEvents Label7 As Label
+    Friend WithEvents Label2 As Label
+    Friend WithEvents labelTree As Label
+    Friend WithEvents Label6 As Label
+    Friend WithEvents btnSearch As Button
+    Friend WithEvents treeUnitRelationships As TreeView
+    Friend WithEvents dtpStartDate As DateTimePicker
+    Friend WithEvents dtpEndDate As DateTimePicker
+    Friend WithEvents btnExitTreeView As Button
+    Friend WithEvents lblMachineCenter As Label
+    Friend WithEvents cbMachineCenters As ComboBox
+    Friend WithEvents ContextMenuStrip1 As ContextMenuStrip
+    Friend WithEvents teBarcode As TextBox
+    Friend WithEvents btnBarcode As Button
+    Friend WithEvents lblUMUsed As Label
+    Friend WithEvents lblUMAvailable As Label
+    Friend WithEvents btnUseRemaining As Button
+
+End Class

@@ -1,0 +1,115 @@
+Imports RenleTro.Velvalin.Core
+
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Public Class FrmMain
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        ' The Finally makes the base Dispose run even if disposing the component list throws.
+        Try
+            ' The disposing flag is False when called from the finalizer, and managed objects must
+            ' not be touched then. The component list may be Nothing if no component needing
+            ' disposal was created.
+            If disposing AndAlso _components IsNot Nothing Then
+                _components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private _components As System.ComponentModel.IContainer
+
+    Private _printerControl As PrinterControl
+
+    Public mMachineCenter As MachineCenter
+    Private _machineCenters As List(Of MachineCenter)
+    ''' <summary>
+    ''' The current production run (if started)
+    ''' </summary>
+    Private _productionRun As ProductionRunMaster
+
+    ''' <summary>
+    ''' Fully qualified because this code sits in a namespace ending in UnitMaster, so a bare
+    ''' UnitMaster here would resolve to that namespace instead of the Core type.
+    ''' </summary>
+    Private _unitMasters As List(Of RenleTro.Velvalin.Core.UnitMaster)
+
+    Private _pendingText As String
+    Private _currentText As String
+    Private _currentState As SysState
+    Private _previousState As SysState
+    Private _lastUpdate As Date
+    Private _lastInput As String
+
+    ''' <summary>
+    ''' The total amount of all input UnitMasters for a current LOS/BOS
+    ''' </summary>
+    Public TotalInput As Double
+
+    ''' <summary>
+    ''' The total amount of all Outputs processed
+    ''' </summary>
+    Public TotalOutput As Double
+
+
+    Public CurrentLabelNum As Integer
+
+    Public MaterialAmtLeft As Integer
+    Private _isAutoClicking As Boolean
+
+    Private ScannedLabels As List(Of String)
+
+    Public mThickness As String
+    Public mGrade As String
+    Public mItemCode As String
+    Public mSpecies As String
+    Public mAvgLength As String
+    Public mPieces As String
+    Public mLF As String
+    Public mBF As String
+    Public mPly As String
+    Public mNumOfFill As String
+    Public mCap As String
+    Public mFill As String
+    Public mWidth As String
+    Public mWorkCenter As String
+    Public mVendor As String
+    Public mCountedBy As String
+    Public mLengths As String
+    Public mInput As String
+    Public InboundCount As Integer
+    Public OutboundCount As Integer
+    Public PrintQueue As List(Of VelvalinLabel)
+
+    Private _coreClient As CoreClientControl
+
+    ''' <summary>
+    ''' Are we connected to The Core now?
+    ''' </summary>
+    Public mCoreConnected As Boolean
+    Private _coreAuthenticated As Boolean
+    ''' <summary>
+    ''' A Windows event source can be registered to only one log, so this source and
+    ''' EVENTLOGGER_LOGNAME must change together. Registering a new source requires administrative
+    ''' rights.
+    ''' </summary>
+    Public Const EVENTLOGGER_SOURCE As String = "GalriTec.Velvalin.UnitMaster"
+    Public Const EVENTLOGGER_LOGNAME As String = "GalriTec"
+    Public elog As EventLog
+
+
+    ''' <summary>
+    ''' These ReadOnly fields can only be assigned in their declaration or in a constructor of this
+    ''' class. Anywhere else, assigning them fails to compile.
+    ''' </summary>
+    Public ReadOnly TEMPLATE_VelvalinLabel As String    'Specific Velvalin Label
+    Public ReadOnly TEMPLATE_VelvalinFGLabel As String
+
+    Private _barcodeEngine As RenleTro.Zebra.BarcodeEngine.BarcodeEngine
+    Private _activeScanner As RenleTro.Zebra.BarcodeEngine.scanner
+    Private _repeaterConnection As RenleTro.Communications.SerialConnection
+End Class
