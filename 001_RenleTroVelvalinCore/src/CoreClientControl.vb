@@ -69,6 +69,19 @@ Public Class CoreClientControl
 
 
     ''' <summary>
+    ''' Makes the events and the status the thread loop reads, with no authentication yet, then
+    ''' initialises the client for the endpoint and serial number. Start runs the loop.
+    ''' </summary>
+    Public Sub New(EndPointName As String, SerialNumber As String)
+        _StationStatus = New StationStatus()
+        _AuthRsp = New CoreAuthResponse(ErrorCode.CredentialsRequired, MessageTable.StringTable.GetString(1662))
+        _ReconnectEvent = New ManualResetEvent(False)
+        _ObsThreadEvent = New ManualResetEvent(False)
+        _StationStatusEvent = New ManualResetEvent(False)
+        InitializeClient(EndPointName, SerialNumber)
+    End Sub
+
+    ''' <summary>
     ''' Base64 of the UTF-8 bytes; for example, "AB12" becomes "QUIxMg==". A Nothing input makes
     ''' GetBytes throw, which is logged, and Nothing is returned.
     ''' </summary>

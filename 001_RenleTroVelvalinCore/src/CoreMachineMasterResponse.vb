@@ -37,6 +37,17 @@ Public Class MachineCenter
     ''' </summary>
     <DataMember(IsRequired:=True, Order:=0)> Public RecordId As Integer
     <DataMember(IsRequired:=True, Order:=1)> Public CenterCode As String
+    ''' <summary>
+    ''' The center's name, as its callers read it; the same value as CenterCode.
+    ''' </summary>
+    Public Property MachineCenter As String
+        Get
+            Return CenterCode
+        End Get
+        Set(value As String)
+            CenterCode = value
+        End Set
+    End Property
     <DataMember(IsRequired:=True, Order:=2)> Public MachineIDRequired As Boolean
     <DataMember(IsRequired:=True, Order:=3)> Public RunNumberRequired As Boolean
     <DataMember(IsRequired:=True, Order:=4)> Public StartTimeRequired As Boolean

@@ -23,6 +23,12 @@ Public Enum ErrorCode
     ServerFault = 9
     NoResponse = 10
     BaseNotAuthorized = 11
+    DBNoRecord = 12
+    CredentialsRequired = 13
+    ''' <summary>
+    ''' The first transfer error code: IsTxError counts this code and every one above it.
+    ''' </summary>
+    ErrMsg = 14
     ''' <summary>
     ''' Unknown stands apart from the sequential codes so that new codes can be added below it
     ''' without renumbering.
