@@ -4,6 +4,19 @@ Imports RenleTro.Windows.Forms
 Public Class FrmFGOutboundDetails
     Public Shared FGData As List(Of VelvalinFGDetails)
 
+    ''' <summary>
+    ''' Lists the length details already held in FGData for the label.
+    ''' </summary>
+    Public Sub New(LabelNum As String)
+        InitializeComponent()
+        lblLabelNum.Text = LabelNum
+        If FGData Is Nothing Then FGData = New List(Of VelvalinFGDetails)
+        For Each fg In FGData
+            dgvInputs.Rows.Add(fg.Length, fg.Pieces, fg.LF)
+        Next
+        AddHandler dgvInputs.CellValidating, AddressOf dgvActions_CellValidating
+    End Sub
+
     Private Sub dgvActions_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles dgvInputs.CellValueChanged
         Try
             For Each row As DataGridViewRow In dgvInputs.Rows

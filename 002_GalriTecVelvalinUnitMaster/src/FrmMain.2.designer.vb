@@ -7,6 +7,7 @@ Partial Class FrmMain
     Friend WithEvents mnuTreeViewer As ToolStripMenuItem
     Friend WithEvents cmsMenu As ContextMenuStrip
     Friend WithEvents picNAPEX As PictureBox
+    Friend WithEvents picMELLELIO As PictureBox
     Friend WithEvents lblLastTagTitle As Label
     Friend WithEvents lblLastTagInfo As Label
     Friend WithEvents ToolTip1 As ToolTip

@@ -53,6 +53,11 @@ Partial Public Class FrmMain
             ' from the server if MachineCenter is set to null
             ChangeState(SysState.Startup)
 
+            ' The station authenticates in the background; OnAuthenticationChanged moves on from
+            ' Connecting once it has.
+            InitCoreClient(App.Configuration.MachineID)
+            ChangeState(SysState.Connecting)
+
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.Error, "Unexpected error during app initialization: {0}", ex.Message + vbCrLf + ex.ToString)
 

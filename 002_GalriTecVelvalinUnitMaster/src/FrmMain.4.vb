@@ -303,6 +303,13 @@ Partial Public Class FrmMain
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The printer's serial number and MAC, shown as the printer label's tool tip.
+    ''' </summary>
+    Private Sub UpdatePrinterInfo(ByVal Info As String)
+        ToolTip1.SetToolTip(lblPrinterStatus, Info)
+    End Sub
+
     Private Sub ShowPrinterState(ByVal PrinterState As PrinterControl.CtrlState)
         Try
             ' These defaults match the Initializing case. Case Else shows any unlisted state in

@@ -212,7 +212,7 @@ Partial Public Class FrmMain
                 ' _activeScanner ends up as the last one in the list.
                 For Each sc In _barcodeEngine.ConnectedScanners
                     _activeScanner = sc
-                    _barcodeEngine.ChangeScannerHostMode(_activeScanner.ScannerId, USBHostMode.SNAPI, True, True)
+                    _barcodeEngine.ChangeScannerHostMode(_activeScanner.ScannerId, USBHostMode.USB_SNAPINoImaging, True, True)
                     _barcodeEngine.ScanEnable(_activeScanner.ScannerId)
                 Next
                 ' The status label is refreshed here only when a scanner is present at startup.
@@ -267,6 +267,17 @@ Partial Public Class FrmMain
             AppLogger.LogMsg(LogLevel.Error, "Error Updating Bar Code Status: {0}", ex)
         End Try
 
+    End Sub
+    ''' <summary>
+    ''' With no scanner connected the label asks for one, which makes CheckDeviceStatus start the
+    ''' engine again.
+    ''' </summary>
+    Private Sub CheckBarcodeEngineStatus(isConnected As Boolean)
+        If _barcodeEngine Is Nothing OrElse _barcodeEngine.NumberOfConnectedScanners = 0 Then
+            lblBarcodeStatus.Text = "Waiting for Connection!"
+            lblBarcodeStatus.ForeColor = Color.White
+            lblBarcodeStatus.BackColor = Color.Red
+        End If
     End Sub
     Private Sub OnScannerConnectionChange(device As scanner, connected As Boolean)
         Try

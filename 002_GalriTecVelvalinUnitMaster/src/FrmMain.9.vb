@@ -17,6 +17,7 @@ Partial Public Class FrmMain
         Summary
         Menu
         Fault
+        Connecting
     End Enum
 
 #End Region
@@ -124,8 +125,8 @@ Partial Public Class FrmMain
                     If Not rr.IsError AndAlso rr.UnitMasterList IsNot Nothing Then
                         If rr.UnitMasterList.Count > 0 Then
                             Dim OutputTickets As New List(Of String)
-                            Dim UnitMasters As New List(Of UnitMaster)
-                            For Each item As UnitMaster In rr.UnitMasterList
+                            Dim UnitMasters As New List(Of RenleTro.Velvalin.Core.UnitMaster)
+                            For Each item As RenleTro.Velvalin.Core.UnitMaster In rr.UnitMasterList
                                 ' A row whose input equals its output is dropped when that ticket
                                 ' is already in the list; other rows are always kept. Only inbound
                                 ' tickets are recorded, so the first such row for a ticket
@@ -156,8 +157,8 @@ Partial Public Class FrmMain
                 If Not rr.IsError AndAlso rr.UnitMasterList IsNot Nothing Then
                     If rr.UnitMasterList.Count > 0 Then
                         Dim OutputTickets As New List(Of String)
-                        Dim UnitMasters As New List(Of UnitMaster)
-                        For Each item As UnitMaster In rr.UnitMasterList
+                        Dim UnitMasters As New List(Of RenleTro.Velvalin.Core.UnitMaster)
+                        For Each item As RenleTro.Velvalin.Core.UnitMaster In rr.UnitMasterList
                             ' Same rule as the ticket search: a repeated row whose input equals
                             ' its output is dropped.
                             If Not (item.InboundUnit = item.OutboundUnit AndAlso OutputTickets.Contains(item.InboundUnit)) Then
@@ -239,26 +240,26 @@ Partial Public Class FrmMain
         End Try
     End Sub
 
-    Private Sub BuildRelationshipTree(unitMasters As List(Of UnitMaster))
+    Private Sub BuildRelationshipTree(unitMasters As List(Of RenleTro.Velvalin.Core.UnitMaster))
         Try
             treeUnitRelationships.Nodes.Clear()
 
             ' Create a dictionary with keys as ticket numbers
             ' that map to a list of unit masters that use the ticket as input.
-            Dim tickets As New Dictionary(Of Long, List(Of UnitMaster))
-            For Each unit As UnitMaster In unitMasters
+            Dim tickets As New Dictionary(Of Long, List(Of RenleTro.Velvalin.Core.UnitMaster))
+            For Each unit As RenleTro.Velvalin.Core.UnitMaster In unitMasters
                 Dim key As String = unit.InboundUnit
                 ' Keys are converted to Long, so "00123" and "123" map to the same list. A
                 ' non-numeric inbound unit throws here, and the outer handler logs it with the
                 ' tree only partly built.
                 If Not tickets.ContainsKey(key) And Not tickets.ContainsKey(key.TrimStart("0"c)) Then
-                    tickets(key) = New List(Of UnitMaster)()
+                    tickets(key) = New List(Of RenleTro.Velvalin.Core.UnitMaster)()
                 End If
                 tickets(key).Add(unit)
             Next
 
             ' Loop over each root node (unit master whose input equals its output).
-            For Each rootUnit As UnitMaster In unitMasters.Where(Function(u) u.InboundUnit = u.OutboundUnit)
+            For Each rootUnit As RenleTro.Velvalin.Core.UnitMaster In unitMasters.Where(Function(u) u.InboundUnit = u.OutboundUnit)
                 Dim rootTicket As String = rootUnit.InboundUnit
                 ' Create the root node.
                 Dim rootNode As TreeNode = treeUnitRelationships.Nodes.Add(rootTicket, $"Material Entered: {rootTicket}")
@@ -269,11 +270,11 @@ Partial Public Class FrmMain
             AppLogger.LogMsg(LogLevel.ERR, "Error building relationship tree: {0}", ex.Message & vbCrLf & ex.ToString)
         End Try
     End Sub
-    Private Sub AddChildRelations(parentNode As TreeNode, outputUnits As Long, tickets As Dictionary(Of Long, List(Of UnitMaster)), seen As HashSet(Of Long))
+    Private Sub AddChildRelations(parentNode As TreeNode, outputUnits As Long, tickets As Dictionary(Of Long, List(Of RenleTro.Velvalin.Core.UnitMaster)), seen As HashSet(Of Long))
         Try
             ' Look up child unit masters that use 'outputUnits' as their input.
             If tickets.ContainsKey(outputUnits) Then
-                For Each outputUnit As UnitMaster In tickets(outputUnits)
+                For Each outputUnit As RenleTro.Velvalin.Core.UnitMaster In tickets(outputUnits)
                     Dim inboundUnit As String = outputUnit.InboundUnit
                     Dim outboundUnit As String = outputUnit.OutboundUnit
 

@@ -658,7 +658,7 @@ Partial Class FrmMain
         Me.lblCoreStatus.Name = "lblCoreStatus"
         Me.lblCoreStatus.Size = New System.Drawing.Size(231, 29)
         Me.lblCoreStatus.TabIndex = 159
-        Me.lblCoreStatus.Tag = "Analysis No/Subscan 0 bit color"
+        Me.lblCoreStatus.Tag = "CORE {0}"
         Me.lblCoreStatus.Text = "Core Offline"
         '
         'btnStartProductionRun

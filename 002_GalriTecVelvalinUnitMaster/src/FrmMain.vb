@@ -23,6 +23,24 @@ Partial Public Class FrmMain
     'Required by the Windows Form Designer
     Private _components As System.ComponentModel.IContainer
 
+    Public Sub New()
+        InitializeComponent()
+        TEMPLATE_VelvalinLabel = "^XA^CI0^FO40,30^A0N,50,50^FDTicket {0}^FS^FO40,90^BCN,100,Y,N,N^FD{0}^FS^FO40,250^A0N,36,36^FDItem: {1}^FS" &
+            "^FO40,295^A0N,36,36^FDSize: {2}^FS^FO40,340^A0N,36,36^FDLF: {3}  BF: {4}  PC: {5}^FS^FO40,385^A0N,36,36^FDLengths: {6}^FS" &
+            "^FO40,430^A0N,36,36^FDVendor: {7}^FS^FO40,475^A0N,36,36^FDWork Center: {8}^FS^FO40,520^A0N,36,36^FDCounted By: {9}  Date: {10}^FS" &
+            "^FO40,565^A0N,36,36^FDType: {11}  Ply: {12}^FS^XZ"
+        TEMPLATE_VelvalinFGLabel = "^XA^CI0^FO40,30^A0N,50,50^FDFG Ticket {0}^FS^FO40,90^BCN,100,Y,N,N^FD{0}^FS^FO40,250^A0N,36,36^FDItem: {1}^FS" &
+            "^FO40,295^A0N,36,36^FDSize: {2}^FS^FO40,340^A0N,36,36^FDLF: {3}  BF: {4}  PC: {5}^FS^FO40,385^A0N,36,36^FDLengths: {6}^FS" &
+            "^FO40,430^A0N,36,36^FDWork Center: {7}^FS^FO40,475^A0N,36,36^FDType: {8}  Ply: {9}^FS^XZ"
+        elog = New EventLog(EVENTLOGGER_LOGNAME) With {.Source = EVENTLOGGER_SOURCE}
+        PrintQueue = New List(Of VelvalinLabel)
+        AddHandler tcInbound.ItemClick, AddressOf HandleTileItemClick
+        AddHandler tcOutbound.ItemClick, AddressOf TileItem_ItemClick
+        Dim deviceStatusTimer As New Timer(_components) With {.Interval = 5000}
+        AddHandler deviceStatusTimer.Tick, AddressOf CheckDeviceStatus
+        deviceStatusTimer.Start()
+    End Sub
+
     Private _printerControl As PrinterControl
 
     Public mMachineCenter As MachineCenter

@@ -15,6 +15,27 @@ Public Class FrmOutboundCreate
     Private isSameAsPro As Boolean
 
     ''' <summary>
+    ''' One row per value btnCreate_Click reads, starting from the values last chosen on frm; the
+    ''' length details start empty for each new output.
+    ''' </summary>
+    Public Sub New(frm As FrmMain, MachineCenter As MachineCenter, ProductionRun As ProductionRunMaster, FGItemCodes As List(Of FGItemCode))
+        InitializeComponent()
+        xFrm = frm
+        mMachineCenter = MachineCenter
+        mUnitMaster = ProductionRun
+        mFGItemCode = If(FGItemCodes, New List(Of FGItemCode))
+        lblMachineCenter.Text = MachineCenter.MachineCenter
+        FrmFGOutboundDetails.FGData = New List(Of VelvalinFGDetails)
+        For Each row In {({"Finished Goods?", frm.mThickness}), ({"Priority?", frm.mSpecies}), ({"Box Height", frm.mGrade}), ({"Edge Prep", frm.mItemCode}),
+                         ({"Knife Cuts/FIL", frm.mPly}), ({"Input Type:", frm.mNumOfFill}), ({"Common Length", frm.mAvgLength}), ({"PCs", frm.mPieces}),
+                         ({"LF", frm.mLF}), ({"BDFT", frm.mBF}), ({"Thickness", frm.mCap}), ({"Fill Width", frm.mFill}), ({"Width", frm.mWidth}),
+                         ({"Vendor", frm.mVendor}), ({"Work Center", frm.mWorkCenter}), ({"Counted By", frm.mCountedBy}), ({"Lengths", frm.mLengths})}
+            dgvInputs.Rows.Add(row(0), If(row(1), ""))
+        Next
+        InitializeInputs()
+    End Sub
+
+    ''' <summary>
     ''' Swaps the value cell of rows with these labels for a combo cell. Rows are matched by label
     ''' text, and rows without a label are skipped.
     ''' </summary>

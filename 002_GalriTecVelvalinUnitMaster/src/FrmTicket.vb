@@ -11,6 +11,40 @@ Public Class FrmTicket
     Public mfrmMain As UnitMaster.FrmMain
     Public mClickedTile As DevExpress.XtraEditors.TileItem
 
+    ''' <summary>
+    ''' Shows the label as text and fills the edit grid in the row order btnEdit_Click reads back.
+    ''' A reprint can't be edited and only a ticket opened from a tile can be removed. An automatic
+    ''' click accepts the ticket as soon as it is shown.
+    ''' </summary>
+    Public Sub New(frm As UnitMaster.FrmMain, Label As RenleTro.Velvalin.Core.VelvalinLabel, IsReprintOnly As Boolean, IsInbound As Boolean,
+                   IsTreeView As Boolean, ClickedTile As DevExpress.XtraEditors.TileItem, IsAutoClick As Boolean)
+        InitializeComponent()
+        mfrmMain = frm
+        mVelvalinLabel = Label
+        mIsReprintOnly = IsReprintOnly
+        mIsInbound = IsInbound
+        mClickedTile = ClickedTile
+        lblTicketNum.Text = Label.LabelNum
+        For Each field In {({"Item Code", Label.ItemCode}), ({"Size", Label.ProductSize}), ({"LF", Label.LF}), ({"BF", Label.BF}), ({"PC", Label.PC}),
+                           ({"Lengths", Label.Lengths}), ({"Type", Label.Type}), ({"Vendor", Label.Vendor}), ({"Work Center", Label.WorkCenter}),
+                           ({"User", Label.CountedBy}), ({"Date", Label.DateField})}
+            dgvTicketEdit.Rows.Add(field(0), If(field(1), ""))
+        Next
+        ShowLabelText()
+        btnEdit.Visible = Not IsReprintOnly
+        btnRemove.Visible = Not IsTreeView AndAlso ClickedTile IsNot Nothing
+        If IsAutoClick Then AddHandler Shown, Sub(sender, e) DialogResult = DialogResult.OK
+    End Sub
+
+    Private Sub ShowLabelText()
+        lblText.Text = "------Finished Goods------" & vbCrLf & "Item Code: " & mVelvalinLabel.ItemCode & vbCrLf & "Size: " & mVelvalinLabel.ProductSize & vbCrLf & "LF: " & mVelvalinLabel.LF & vbCrLf & "BF: " & mVelvalinLabel.BF & vbCrLf & "PC: " & mVelvalinLabel.PC & vbCrLf & "Lengths: " & mVelvalinLabel.Lengths & vbCrLf & "Type: " & mVelvalinLabel.Type & vbCrLf & "Vendor: " & mVelvalinLabel.Vendor & vbCrLf & "Work Center: " & mVelvalinLabel.WorkCenter & vbCrLf & "User: " & mVelvalinLabel.CountedBy & vbCrLf & "Date: " & mVelvalinLabel.DateField
+        If mVelvalinLabel.FGDetails IsNot Nothing Then
+            For Each length In mVelvalinLabel.FGDetails
+                lblText.Text += vbCrLf & "------Length------" & vbCrLf & "Length: " & length.Length & vbCrLf & "PC: " & length.Pieces & vbCrLf & "LF: " & length.LF
+            Next
+        End If
+    End Sub
+
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button1.Click
         ' Button1 has more than one role, chosen by its caption. Only "Exit" or "Done" closes the
         ' form with OK. Any other caption opens the length-details form for this label.
@@ -178,12 +212,7 @@ Public Class FrmTicket
 
             ' The text view is rebuilt from the saved values, and one block is added for each
             ' length entry.
-            lblText.Text = "------Finished Goods------" & vbCrLf & "Item Code: " & mVelvalinLabel.ItemCode & vbCrLf & "Size: " & mVelvalinLabel.ProductSize & vbCrLf & "LF: " & mVelvalinLabel.LF & vbCrLf & "BF: " & mVelvalinLabel.BF & vbCrLf & "PC: " & mVelvalinLabel.PC & vbCrLf & "Lengths: " & mVelvalinLabel.Lengths & vbCrLf & "Type: " & mVelvalinLabel.Type & vbCrLf & "Vendor: " & mVelvalinLabel.Vendor & vbCrLf & "Work Center: " & mVelvalinLabel.WorkCenter & vbCrLf & "User: " & mVelvalinLabel.CountedBy & vbCrLf & "Date: " & mVelvalinLabel.DateField
-            If mVelvalinLabel.FGDetails IsNot Nothing Then
-                For Each length In mVelvalinLabel.FGDetails
-                    lblText.Text += vbCrLf & "------Length------" & vbCrLf & "Length: " & length.Length & vbCrLf & "PC: " & length.Pieces & vbCrLf & "LF: " & length.LF
-                Next
-            End If
+            ShowLabelText()
         End If
     End Sub
 

@@ -86,6 +86,16 @@ Public Class PrinterControl
 
     'Public Methods and Properties
 
+    Public Sub New(Config As ZebraConfig)
+        mConfig = Config
+        mEventQueue = New BlockingQueue(Of CtrlEvent)
+        If String.IsNullOrEmpty(Config.IPAddress) Then
+            SetCommPort(Config.ComPort, Config.Baudrate)
+        Else
+            SetIPAddress(Config.IPAddress)
+        End If
+    End Sub
+
     Public ReadOnly Property IsConnected As Boolean
         Get
             ' Reflects the transport link, not the mConnected flag.

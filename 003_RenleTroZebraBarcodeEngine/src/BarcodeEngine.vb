@@ -53,6 +53,14 @@ Public Class BarcodeEngine
 
 #End Region
 
+    Public Sub New()
+        coreScanner = New CCoreScannerClass
+        scannersById = New SortedList(Of Integer, scanner)
+        AddHandler coreScanner.PNPEvent, AddressOf OnScannerPNPEvent
+        AddHandler coreScanner.BarcodeEvent, AddressOf OnBarCodeDataEvent
+        AddHandler coreScanner.ImageEvent, AddressOf OnImageEvent
+    End Sub
+
 #Region "Methods to open and close sessions with Core Scanner Server"
 
     ''' <summary>
@@ -561,6 +569,44 @@ Public Class ScannerPNPArguments
         End Get
     End Property
 
+End Class
+
+''' <summary>
+''' One scanner as the topology reply, GetScanners and PNP events carry it; cascaded scanners sit in
+''' its own scanners element.
+''' </summary>
+<Serializable()>
+<XmlRoot("scanner")>
+Public Class scanner
+    <XmlElement("scannerID")>
+    Public ScannerId As Integer
+    <XmlElement("modelnumber")>
+    Public ModelNumber As String
+    <XmlElement("serialnumber")>
+    Public SerialNumber As String
+    <XmlArray("scanners"), XmlArrayItem("scanner")>
+    Public cascadedScanners As New List(Of scanner)
+
+    ''' <summary>
+    ''' Equal by ScannerId, so a cascaded scanner read from a PNP event removes the stored one.
+    ''' </summary>
+    Public Overrides Function Equals(obj As Object) As Boolean
+        Return TypeOf obj Is scanner AndAlso CType(obj, scanner).ScannerId = ScannerId
+    End Function
+
+    Public Overrides Function GetHashCode() As Integer
+        Return ScannerId
+    End Function
+
+End Class
+
+''' <summary>
+''' Event kinds to register for; RegisterForEvents adds them to its string list, so they go out as
+''' arg-int text ("16", "1").
+''' </summary>
+Friend NotInheritable Class Constants
+    Public Const SCANNER_PNP As Integer = ScannerEventID.Subscribe_PNP
+    Public Const BARCODE_EVENT As Integer = ScannerEventID.Subscribe_Barcode
 End Class
 
 #End Region
