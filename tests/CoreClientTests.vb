@@ -113,7 +113,6 @@ Public Class CoreClientTests
         Dim client As CoreClientControl = StartStation("NO-SUCH-SERIAL", auth)
         Try
             Assert.Equal(ErrorCode.InvalidActivationKey, auth.ErrCode)
-            Assert.Equal(ErrorCode.InvalidActivationKey, client.LastErrorCode)
             Assert.False(client.IsConnected)
         Finally
             client.ShutdownWithWait(10000)

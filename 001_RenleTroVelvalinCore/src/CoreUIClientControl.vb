@@ -135,8 +135,14 @@ Public Class CoreUIClientControl : Inherits ThreadManager
         ' 258 equals WaitHandle.WaitTimeout.
         If iResult = 258 Then 'Time Wait expired
           If IsConnected Then
-            ' Keep-alive call. An exception here is logged below and the loop keeps running.
-            KrakenClient.GetVersion()
+            ' Keep-alive call. A failure aborts the client, since Mono leaves a dead channel Opened,
+            ' so a later pass subscribes again; the exception is logged below.
+            Try
+              KrakenClient.GetVersion()
+            Catch keepAliveEx As Exception
+              KrakenClient.Abort()
+              Throw
+            End Try
           End If
         End If
       Catch syscaught As Exception

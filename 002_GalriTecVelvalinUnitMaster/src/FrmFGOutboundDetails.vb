@@ -19,7 +19,7 @@ Public Class FrmFGOutboundDetails
 
     Private Sub dgvActions_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles dgvInputs.CellValueChanged
         Try
-            For Each row As DataGridViewRow In dgvInputs.Rows
+            For Each row As DataGridViewRow In dgvInputs.Rows.Cast(Of DataGridViewRow).ToList()
                 If row.Cells(0).Value <> "" And row.Cells(1).Value <> "" Then
                     ' Lineal feet is length times pieces, e.g. 12 x 50 = 600. Every filled row is
                     ' recomputed on any cell change.

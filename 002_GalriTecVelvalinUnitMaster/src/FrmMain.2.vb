@@ -214,11 +214,11 @@ Partial Public Class FrmMain
 
         ' DEF-2471 - Unit Master App Remains Open in Operating System
         ActivityLogger.Log("Stopping Unit Master application...")
-        ' Every process with this application's name and an empty main window title is killed.
-        ' Only windowless instances are ended.
+        ' Every other process with this application's name and an empty main window title is
+        ' killed. Only windowless instances are ended; this one still has to save its window state.
         Dim proc As Array = Diagnostics.Process.GetProcessesByName(ApplicationName)
         For Each runningProcess As Process In proc
-            If runningProcess.MainWindowTitle = "" Then
+            If runningProcess.MainWindowTitle = "" AndAlso runningProcess.Id <> Process.GetCurrentProcess().Id Then
                 runningProcess.Kill()
             End If
         Next

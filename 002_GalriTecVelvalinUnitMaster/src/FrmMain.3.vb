@@ -315,6 +315,8 @@ Partial Public Class FrmMain
                     App.Configuration.Write()
                 End If
 
+                RefreshMachineCenterList(Nothing, Nothing)
+
                 ' If no center matches the configured name, mMachineCenter keeps its previous
                 ' value.
                 For Each center In _machineCenters

@@ -77,7 +77,7 @@ Partial Public Class FrmMain
         If (Not (cbMachineCenters.SelectedItem = App.Configuration.MachineCenter)) Then
             SaveProductionRun()
 
-            If Not String.IsNullOrWhiteSpace(cbMachineCenters.SelectedItem.ToString) Then
+            If Not String.IsNullOrWhiteSpace(CStr(cbMachineCenters.SelectedItem)) Then
                 App.Configuration.MachineCenter = cbMachineCenters.SelectedItem.ToString()
                 App.Configuration.Write()
 

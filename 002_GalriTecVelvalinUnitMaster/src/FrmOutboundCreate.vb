@@ -97,7 +97,7 @@ Public Class FrmOutboundCreate
         Next
 
         ' Every combo starts on its first item, so no combo value is empty when Create is pressed.
-        For Each xRow As DataGridViewRow In dgvInputs.Rows
+        For Each xRow As DataGridViewRow In dgvInputs.Rows.Cast(Of DataGridViewRow).ToList() ' a copy: under Mono a value set changes the live row list
             If TypeOf xRow.Cells(1) Is DataGridViewComboBoxCell Then
                 Dim comboCell As DataGridViewComboBoxCell = DirectCast(xRow.Cells(1), DataGridViewComboBoxCell)
 
@@ -255,10 +255,10 @@ Public Class FrmOutboundCreate
 
                 ' Inbound numbers are zero-padded to 7 digits and outbound to 8. Example: 1234
                 ' becomes "0001234" or "00001234".
-                mVelvalinLabel.Direction = "Inbound"
+                mVelvalinLabel.Direction = "In"
                 mVelvalinLabel.LabelNum = xFrm.CurrentLabelNum.ToString("D7")
             Else
-                mVelvalinLabel.Direction = "Outbound"
+                mVelvalinLabel.Direction = "Out"
                 mVelvalinLabel.LabelNum = xFrm.CurrentLabelNum.ToString("D8")
             End If
             mVelvalinLabel.MachineCenter = mMachineCenter.MachineCenter
@@ -571,7 +571,7 @@ Public Class FrmOutboundCreate
                     totalPCs += FG.Pieces
                 Next
 
-                For Each xRow As DataGridViewRow In dgvInputs.Rows
+                For Each xRow As DataGridViewRow In dgvInputs.Rows.Cast(Of DataGridViewRow).ToList()
                     If xRow.Cells(0).Value IsNot Nothing AndAlso xRow.Cells(1).Value IsNot Nothing Then
                         Dim FieldName As String = xRow.Cells(0).Value.ToString.Trim
 

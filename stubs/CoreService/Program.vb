@@ -41,6 +41,9 @@ Public Module Program
             Return 2
         End Try
 
+        ' Mono's service side holds a pool thread for every open session, and CoreClientControl
+        ' leaves one open per call: without spare threads each new session waits for the pool to grow.
+        Threading.ThreadPool.SetMinThreads(200, 200)
         Dim binding As New NetTcpBinding(SecurityMode.None) With {.SendTimeout = TimeSpan.FromSeconds(10)}
         Dim host As New ServiceHost(svc)
         host.AddServiceEndpoint(GetType(ICoreService), binding, $"net.tcp://127.0.0.1:{port}/Core")

@@ -1,6 +1,7 @@
 ' The Velvalin Core stand-in's service (see Program.vb): one instance behind both endpoints,
 ' called concurrently, its records guarded by one lock. Answers come only from what it holds:
-' DBNoRecord where nothing matches, NotAuthorized for a token it did not issue (or one logged off
+' DBNoRecord where nothing matches (unit queries answer an empty list: the station reads that as a
+' unit it does not know yet), NotAuthorized for a token it did not issue (or one logged off
 ' or dropped by a restart), InvalidActivationKey for an unknown key. Callbacks to management
 ' clients go out in order on a thread of their own, so a slow client never holds up a call; a
 ' subscriber whose channel fails is dropped.
@@ -317,20 +318,20 @@ Public Class Service
                 Next
             Loop
         End SyncLock
-        Return Rows(found, Function(l) New CoreUnitMasterResponse(AuthToken, l))
+        Return New CoreUnitMasterResponse(AuthToken, found)
     End Function
 
     Public Function UnitMaster_GetByInboundAndOutboundUnit(AuthToken As String, InboundUnit As Long, OutboundUnit As Long) As CoreUnitMasterResponse Implements ICoreService.UnitMaster_GetByInboundAndOutboundUnit
         If Caller(AuthToken) Is Nothing Then Return Denied(Of CoreUnitMasterResponse)()
         Dim found = Query(Units, Function(u) Num(u.InboundUnit) = InboundUnit AndAlso Num(u.OutboundUnit) = OutboundUnit)
         found.Reverse()
-        Return Rows(found, Function(l) New CoreUnitMasterResponse(AuthToken, l))
+        Return New CoreUnitMasterResponse(AuthToken, found)
     End Function
 
     Public Function UnitMaster_GetByDateRange(AuthToken As String, StartDate As Date, EndDate As Date) As CoreUnitMasterResponse Implements ICoreService.UnitMaster_GetByDateRange
         If Caller(AuthToken) Is Nothing Then Return Denied(Of CoreUnitMasterResponse)()
         Dim found = Query(Units, Function(u) u.TimeStamp >= StartDate AndAlso u.TimeStamp <= EndDate)
-        Return Rows(found, Function(l) New CoreUnitMasterResponse(AuthToken, l))
+        Return New CoreUnitMasterResponse(AuthToken, found)
     End Function
 
     Public Function FGItemCode_GetAll(AuthToken As String) As CoreFGItemCodeLogResponse Implements ICoreService.FGItemCode_GetAll

@@ -1,0 +1,208 @@
+Imports System.Threading
+Imports DevExpress.XtraEditors
+Imports GalriTec.Velvalin.UnitMaster
+Imports RenleTro.Velvalin.Core
+
+''' <summary>
+''' The production jobs J2–J9 and J12 through FrmMain's own handlers and dialogs, answered as an
+''' operator would, checking what Core and the printer received; then the rules they rest on.
+''' </summary>
+<Collection("CoreScanner")>
+Public Class StationProductionTests
+    Implements IClassFixture(Of StationFixture)
+
+    Private ReadOnly Stand As StationFixture
+
+    Public Sub New(fixture As StationFixture)
+        Stand = fixture
+        Assert.True(CoreScannerPort.Port > 0)
+    End Sub
+
+    Private Shared Function Until(condition As Func(Of Boolean), Optional timeout As Integer = 20000) As Boolean
+        Return SpinWait.SpinUntil(condition, timeout)
+    End Function
+
+    Private Shared Function Processing(center As String) As Station
+        Dim station As New Station(Sub(c) c.MachineCenter = center)
+        Assert.True(station.WaitState(FrmMain.SysState.WaitingForProductionRun))
+        station.Act(Sub() station.Form.btnStartProductionRun.PerformClick())
+        Assert.True(station.WaitState(FrmMain.SysState.Processing))
+        Return station
+    End Function
+
+    Private Shared Sub Scan(station As Station, code As String)
+        station.Post(Sub()
+                         station.Form.teBarcode.Text = code
+                         station.Form.btnBarcode.PerformClick()
+                     End Sub)
+    End Sub
+
+    Private Shared Function Tiles(station As Station, group As Func(Of TileGroup)) As List(Of TileItem)
+        Return station.Get(Function() group().Items.Cast(Of TileItem)().ToList())
+    End Function
+
+    Private Shared Function TileText(station As Station, tile As TileItem) As String
+        Return station.Get(Function() String.Join("|", tile.Elements.Cast(Of TileItemElement)().Select(Function(e) e.Text)))
+    End Function
+
+    Private Function Unit(n As Long) As RenleTro.Velvalin.Core.UnitMaster
+        Dim rsp As CoreUnitMasterResponse = Nothing
+        Stand.Probe.UnitMaster_GetByInboundAndOutboundUnit(n, n, rsp)
+        Return rsp.UnitMasterList?.FirstOrDefault()
+    End Function
+
+    ''' <summary>
+    ''' A received unit of this test's own, with its ticket, so tests don't share material.
+    ''' </summary>
+    Private Sub Receive(n As Long, bf As Integer)
+        Dim r As CoreResponse = Nothing
+        Assert.True(Stand.Probe.UnitMaster_Insert(New RenleTro.Velvalin.Core.UnitMaster("RCV", n, n, 0, "", bf, "BF", "", 8, "Receiving", "Mill", ""), r))
+        Assert.True(Stand.Probe.TicketLog_Insert(New VelvalinLabel With {.LabelNum = CStr(n), .Direction = "In", .BF = CStr(bf), .LF = CStr(bf * 2),
+                                                 .Vendor = "Mill", .Width = "5", .Species = "Red Oak", .Grade = "FAS", .Thickness = "4/4", .ItemCode = "No"}, r))
+    End Sub
+
+    Private Function Highest(direction As String) As Integer
+        Dim rsp As CoreTicketLogResponse = Nothing
+        Stand.Probe.TicketLog_GetHighestLabelNum(direction, rsp)
+        Return If(rsp.LabelNum Is Nothing, 0, CInt(rsp.LabelNum))
+    End Function
+
+    Private Function Ticket(labelNum As String) As VelvalinLabel
+        Dim rsp As CoreTicketLogResponse = Nothing
+        Stand.Probe.TicketLog_GetByLabelNum(labelNum, rsp)
+        Return rsp.TicketResponse
+    End Function
+
+    ''' <summary>
+    ''' Fills FrmOutboundCreate's rows by their labels (a combo takes the text of one of its items)
+    ''' and presses Create.
+    ''' </summary>
+    Private Shared Function CreateOutbound(station As Station, values As Dictionary(Of String, String), Optional fg As Boolean = False) As FrmOutboundCreate
+        station.Post(Sub() station.Form.btnCreateOutbound.PerformClick())
+        Dim dlg = station.WaitDialog(Of FrmOutboundCreate)()
+        station.Act(Sub()
+                        For Each row As DataGridViewRow In dlg.dgvInputs.Rows
+                            Dim label As String = CStr(row.Cells(0).Value)
+                            If label IsNot Nothing AndAlso values.ContainsKey(label) Then row.Cells(1).Value = values(label)
+                        Next
+                        dlg.chkFG.Checked = fg
+                    End Sub)
+        Return dlg
+    End Function
+
+    <Fact>
+    Public Sub J2_StartingTheRunBringsBackItsUnits()
+        Receive(310001, 300)
+        Using station As New Station(Sub(c) c.MachineCenter = "Ultra Sander")
+            Assert.True(station.WaitState(FrmMain.SysState.WaitingForProductionRun))
+            Dim run = Stand.LatestRun("Ultra Sander")
+            run.InboundUnits = ",310001,"
+            Dim rsp As CoreResponse = Nothing
+            Assert.True(Stand.Probe.ProductionRunMaster_Update(run, rsp))
+            station.Act(Sub() station.Form.btnStartProductionRun.PerformClick())
+            Assert.True(station.WaitState(FrmMain.SysState.Processing))
+            Assert.True(station.Get(Function() station.Form.TabControlMain.Visible))
+            Dim tile = Assert.Single(Tiles(station, Function() station.Form.tgInbound))
+            Assert.Equal("310001|300 BF", TileText(station, tile))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J3_ScannedUnitsBecomeInboundTiles()
+        Receive(320001, 500)
+        Using station = Processing("Flooring / Lateral Crosscut")
+            CoreScannerPort.Send("320001")
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgInbound).Count = 1))
+            Assert.Equal("320001|500 BF", TileText(station, Tiles(station, Function() station.Form.tgInbound)(0)))
+
+            Scan(station, "320001")
+            Assert.Contains("already been scanned", station.AnswerMessage())
+            Scan(station, "12AB5")
+            Assert.Contains("not valid", station.AnswerMessage())
+
+            Scan(station, "320099")
+            Dim input = station.WaitDialog(Of FrmInput)()
+            station.Act(Sub()
+                            input.txtInput.Text = "75"
+                            input.btnOK.PerformClick()
+                        End Sub)
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgInbound).Count = 2))
+            Assert.Equal(75, Unit(320099).UnusedMaterialAmt)
+            Assert.Equal(575, station.Get(Function() station.Form.MaterialAmtLeft))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J4_RemovingAnInboundTileTakesTheUnitOut()
+        Receive(330001, 240)
+        Using station = Processing("High Speed")
+            Scan(station, "330001")
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgInbound).Count = 1))
+            Dim tile = Tiles(station, Function() station.Form.tgInbound)(0)
+            station.Post(Sub() tile.PerformItemClick())
+            Dim ticketForm = station.WaitDialog(Of FrmTicket)()
+            Assert.Contains("BF: 240", station.Get(Function() ticketForm.lblText.Text))
+            station.Act(Sub() ticketForm.btnRemove.PerformClick())
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgInbound).Count = 0))
+            Assert.Equal(0, station.Get(Function() station.Form.MaterialAmtLeft))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J5_to_J8_CreatePrintReprintAndUseRemaining()
+        Receive(340001, 500)
+        Using station = Processing("Rough Mill")
+            Scan(station, "340001")
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgInbound).Count = 1))
+
+            ' J5: more than the remaining 500 BF is refused; 10 pieces of 8 ft at 5 in wide, rough
+            ' trimmed, give 80 LF and 34 BF.
+            Dim dlg = CreateOutbound(station, New Dictionary(Of String, String) From {{"Finished Goods?", "Rough Trim"}, {"Common Length", "8"}, {"PCs", "1000"}})
+            station.Post(Sub() dlg.btnCreate.PerformClick())
+            Assert.Contains("Not enough material", station.AnswerMessage())
+            station.Act(Sub() dlg.dgvInputs.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(0).Value) = "PCs").Cells(1).Value = "10")
+            station.Post(Sub() dlg.btnCreate.PerformClick())
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgOutbound).Count = 1))
+            Dim tile = Tiles(station, Function() station.Form.tgOutbound)(0)
+            Dim queued As VelvalinLabel = station.Get(Function() station.Form.PrintQueue.Single())
+            Assert.Equal("80", queued.LF)
+            Assert.Equal("34", queued.BF)
+            Assert.Equal("Out", queued.Direction)
+
+            ' J6: the operator edits the vendor and accepts: the label takes the next number after
+            ' the highest In and Out, Core stores its unit rows and ticket, the printer gets it.
+            Dim expected As String = (Math.Max(Highest("In"), Highest("Out")) + 1).ToString("000000")
+            station.Post(Sub() tile.PerformItemClick())
+            Dim ticketForm = station.WaitDialog(Of FrmTicket)()
+            station.Act(Sub()
+                            ticketForm.btnEdit.PerformClick()
+                            ticketForm.dgvTicketEdit.Rows(7).Cells(1).Value = "Mill Yard"
+                            ticketForm.btnEdit.PerformClick()
+                            ticketForm.Button1.PerformClick()
+                        End Sub)
+            Assert.True(Until(Function() station.Get(Function() tile.Checked)))
+            Assert.Equal(expected, queued.LabelNum)
+            Assert.Equal("Mill Yard", Ticket(expected).Vendor)
+            Assert.NotNull(Unit(CLng(expected)))
+            Assert.True(Until(Function() Stand.Labels().Contains("^FDTicket " & expected & "^FS")))
+            Assert.Contains("^FDVendor: Mill Yard^FS", Stand.Labels())
+            Assert.Equal(466, station.Get(Function() station.Form.MaterialAmtLeft))
+            Assert.True(Until(Function() Unit(340001).UnusedMaterialAmt = 466))
+
+            ' J8: the printed tile prints its label again.
+            Dim copies As Func(Of Integer) = Function() Stand.Labels().Split({"^FDTicket " & expected & "^FS"}, StringSplitOptions.None).Length
+            Dim printed As Integer = copies()
+            station.Post(Sub() tile.PerformItemClick())
+            Dim reprint = station.WaitDialog(Of FrmTicket)()
+            station.Act(Sub() reprint.Button1.PerformClick())
+            Assert.True(Until(Function() copies() > printed))
+
+            ' J7: the remaining 466 BF become one more label, clicked and accepted on their own.
+            station.Act(Sub() station.Form.btnUseRemaining.PerformClick())
+            Assert.True(Until(Function() station.Get(Function() station.Form.tgOutbound.Items.Count = 2 AndAlso CType(station.Form.tgOutbound.Items(1), TileItem).Checked)))
+            Assert.Equal(0, station.Get(Function() station.Form.MaterialAmtLeft))
+            Assert.Equal("466", Ticket((CInt(expected) + 1).ToString("000000")).BF)
+        End Using
+    End Sub
+
+End Class
