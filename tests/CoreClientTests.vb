@@ -102,6 +102,10 @@ Public Class CoreClientTests
             Assert.Equal("RM1", back.TicketResponse.ItemCode)
             Assert.Equal("120", back.TicketResponse.BF)
             Assert.Equal("Red Oak", back.TicketResponse.Species)
+            ' Shutting down logs the station off and closes its channel without waiting out Mono's close.
+            Dim logoffs As Integer = Core.Count("logged off: UnitMaster 1")
+            Assert.True(client.ShutdownWithWait(5000))
+            Assert.True(Core.WaitFor("logged off: UnitMaster 1", logoffs + 1))
         Finally
             client.ShutdownWithWait(10000)
         End Try

@@ -81,7 +81,7 @@ Public Class StationProductionTests
         station.Post(Sub() station.Form.btnCreateOutbound.PerformClick())
         Dim dlg = station.WaitDialog(Of FrmOutboundCreate)()
         station.Act(Sub()
-                        For Each row As DataGridViewRow In dlg.dgvInputs.Rows
+                        For Each row As DataGridViewRow In dlg.dgvInputs.Rows.Cast(Of DataGridViewRow)().ToList()
                             Dim label As String = CStr(row.Cells(0).Value)
                             If label IsNot Nothing AndAlso values.ContainsKey(label) Then row.Cells(1).Value = values(label)
                         Next
@@ -202,6 +202,109 @@ Public Class StationProductionTests
             Assert.True(Until(Function() station.Get(Function() station.Form.tgOutbound.Items.Count = 2 AndAlso CType(station.Form.tgOutbound.Items(1), TileItem).Checked)))
             Assert.Equal(0, station.Get(Function() station.Form.MaterialAmtLeft))
             Assert.Equal("466", Ticket((CInt(expected) + 1).ToString("000000")).BF)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J9_EndingTheRunClosesItAndItsPairAndShowsTheSummary()
+        Dim r As CoreResponse = Nothing
+        Assert.True(Stand.Probe.ProductionRunMaster_Insert(New ProductionRunMaster With {.ProdRun = "E-1", .MachineID = "UM01", .MachineCenter = "Eventory",
+                                                           .Status = "Active", .OpenDate = Now, .InboundUnits = "", .OutboundUnits = "", .User = ""}, r))
+        Using station = Processing("Partner")
+            station.Act(Sub() station.Form.btnEndProdRun.PerformClick())
+            Assert.True(station.WaitState(FrmMain.SysState.Summary))
+            Assert.Equal("Closed", Stand.LatestRun("Partner").Status)
+            Assert.Equal("Closed", Stand.LatestRun("Eventory").Status)
+            Dim rows = station.Get(Function() station.Form.dgvSummary.Rows.Cast(Of DataGridViewRow)().Where(Function(x) Not x.IsNewRow).Select(Function(x) x.Cells(0).Value & "=" & x.Cells(1).Value).ToList())
+            Assert.Equal({"Machine ID=UM01", "Machine Center=Partner", "Material Input (BF)=0", "Material Output (BF)=0", "Yield=- -"}, rows)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J12_AnotherCenterSavesTheRunAndStartsProcessingThere()
+        Using station = Processing("Cut-Off Saw")
+            station.Act(Sub() station.Form.cbMachineCenters.SelectedItem = "High Speed")
+            Assert.Equal("High Speed", App.Configuration.MachineCenter)
+            Assert.Equal(FrmMain.SysState.Processing, station.State)
+            Assert.Equal("High Speed", station.Get(Function() station.Form.mMachineCenter.MachineCenter))
+            Assert.Equal("Running", Stand.LatestRun("Cut-Off Saw").Status)
+            Assert.NotEqual("Closed", Stand.LatestRun("High Speed").Status)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' An output larger than the first unit's rest takes the rest of that unit and part of the next,
+    ''' links both units to the label, and numbers the label after the higher of In and Out.
+    ''' </summary>
+    <Fact>
+    Public Sub MaterialIsConsumedAcrossUnitsInScanOrder()
+        Receive(350001, 500)
+        Receive(350002, 250)
+        Dim r As CoreResponse = Nothing
+        Dim outNum As Integer = Math.Max(Highest("In"), Highest("Out")) + 500
+        Assert.True(Stand.Probe.TicketLog_Insert(New VelvalinLabel With {.LabelNum = CStr(outNum), .Direction = "Out"}, r))
+        Using station = Processing("Eventory")
+            Scan(station, "350001")
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgInbound).Count >= 1))
+            Scan(station, "350002")
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgInbound).Count >= 2))
+            ' 1440 LF at 5 in wide, rough trimmed, is 600 BF.
+            Dim dlg = CreateOutbound(station, New Dictionary(Of String, String) From {{"Finished Goods?", "Rough Trim"}, {"LF", "1440"}})
+            station.Post(Sub() dlg.btnCreate.PerformClick())
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgOutbound).Count = 1))
+            Dim tile = Tiles(station, Function() station.Form.tgOutbound)(0)
+            station.Post(Sub() tile.PerformItemClick())
+            Dim ticketForm = station.WaitDialog(Of FrmTicket)()
+            station.Act(Sub() ticketForm.Button1.PerformClick())
+            Assert.True(Until(Function() station.Get(Function() tile.Checked)))
+            Dim label As Long = outNum + 1
+            Assert.Equal(label.ToString("000000"), station.Get(Function() tile.Elements(0).Text))
+            Assert.True(Until(Function() Unit(350002).UnusedMaterialAmt = 150))
+            Assert.Equal(0, Unit(350001).UnusedMaterialAmt)
+            For Each inbound In {350001L, 350002L}
+                Dim rsp As CoreUnitMasterResponse = Nothing
+                Stand.Probe.UnitMaster_GetByInboundAndOutboundUnit(inbound, label, rsp)
+                Assert.Single(rsp.UnitMasterList)
+            Next
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The item code each center builds from the same entries; and the 5–6 digit ticket rule.
+    ''' </summary>
+    <Fact>
+    Public Sub ItemCodesFollowTheCenterAndTicketsHaveFiveOrSixDigits()
+        Receive(360001, 500)
+        Using station = Processing("Cut-Off Saw")
+            Scan(station, "360001")
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgInbound).Count = 1))
+            Dim entries As New Dictionary(Of String, String) From {{"Finished Goods?", "Rough Trim"}, {"Priority?", "High"}, {"Box Height", "AS1"},
+                {"Width", "5"}, {"Lengths", "8"}, {"Common Length", "8"}, {"PCs", "1"}}
+            Dim expected As New Dictionary(Of String, String) From {{"Rough Mill", "HighR50008"}, {"Cut-Off Saw", "HighR5000NO_LEN"}, {"High Speed", "HighRAS1_5000X_8LML"}}
+            Dim run = Stand.LatestRun("Cut-Off Saw")
+            For Each center In expected.Keys
+                Dim rsp As CoreMachineCenterResponse = Nothing
+                Stand.Probe.MachineCenterInfo_GetByMachineCenter(center, rsp)
+                Dim queued As Integer = station.Get(Function() station.Form.PrintQueue.Count)
+                Dim dlg = station.Get(Function() New FrmOutboundCreate(station.Form, rsp.MachineCenterList(0), run, New List(Of FGItemCode)))
+                station.Post(Sub() dlg.ShowDialog())
+                station.WaitDialog(Of FrmOutboundCreate)()
+                station.Act(Sub()
+                                For Each row As DataGridViewRow In dlg.dgvInputs.Rows.Cast(Of DataGridViewRow)().ToList()
+                                    Dim label As String = CStr(row.Cells(0).Value)
+                                    If label IsNot Nothing AndAlso entries.ContainsKey(label) Then row.Cells(1).Value = entries(label)
+                                Next
+                            End Sub)
+                station.Post(Sub() dlg.btnCreate.PerformClick())
+                Assert.True(Until(Function() station.Get(Function() station.Form.PrintQueue.Count) = queued + 1), center)
+                Assert.Equal(expected(center), station.Get(Function() station.Form.PrintQueue.Last().ItemCode))
+            Next
+            For Each ticketNumber In {"12345", "123456"}
+                Assert.True(station.Get(Function() station.Form.IsFiveOrSixDigitNumber(ticketNumber)))
+            Next
+            For Each ticketNumber In {"1234", "1234567", "12a45"}
+                Assert.False(station.Get(Function() station.Form.IsFiveOrSixDigitNumber(ticketNumber)))
+            Next
         End Using
     End Sub
 

@@ -1,8 +1,9 @@
 ' Example for the Core library (part 001) against the Core server stand-in (stubs/CoreService),
 ' endpoints from App.config (127.0.0.1:8731). A management client (CoreUIClientControl) lists the
 ' stations and service statuses and prints the events it is called back with; a station client
-' (CoreClientControl, serial "UM01") authenticates, stores and reads back a ticket and a unit, asks
-' the highest label number and logs an observation, which goes to the local store on shutdown.
+' (CoreClientControl, serial "UM01") authenticates, asks the highest Out label number, stores the next
+' one as a ticket and a unit and reads them back, and logs an observation, which goes to the local
+' store on shutdown. Run the stand-in first: mono stubs/CoreService/bin/Debug/net48/CoreService.exe
 Module Program
 
     Function Main() As Integer
@@ -32,7 +33,9 @@ Module Program
         Console.WriteLine("version: " & core.GetVersion())
 
         Dim reply As CoreResponse = Nothing, ticketRsp As CoreTicketLogResponse = Nothing, unitRsp As CoreUnitMasterResponse = Nothing
-        Dim labelNum As String = (Date.Now.Ticks Mod 900000 + 200000).ToString()
+        core.TicketLog_GetHighestLabelNum("Out", ticketRsp)
+        Console.WriteLine($"highest Out label: {ticketRsp.ErrCode} {ticketRsp.LabelNum}")
+        Dim labelNum As String = If(ticketRsp.IsError, 200001, CLng(ticketRsp.LabelNum) + 1).ToString()
         Dim ticket As New VelvalinLabel With {.LabelNum = labelNum, .Direction = "Out", .ItemCode = "RM1", .BF = "120",
                                               .LF = "90", .MachineCenter = "Rough Mill", .MachineID = "UM01", .Species = "Red Oak"}
         core.TicketLog_Insert(ticket, reply)
@@ -46,7 +49,7 @@ Module Program
         Console.WriteLine($"unit read back: {unitRsp.ErrCode}, {unitRsp.UnitMasterList?.FirstOrDefault()?.UnusedMaterialAmt} {unitRsp.UnitMasterList?.FirstOrDefault()?.MaterialUM}")
 
         core.TicketLog_GetHighestLabelNum("Out", ticketRsp)
-        Console.WriteLine($"highest Out label: {ticketRsp.ErrCode} {ticketRsp.LabelNum}")
+        Console.WriteLine($"highest Out label now: {ticketRsp.ErrCode} {ticketRsp.LabelNum}")
 
         Dim obs As New Observation With {.ObservationTime = Date.Now, .SerializedTID = "EX-" & labelNum, .StationName = "UnitMaster 1",
                                          .ObsType = Observation.ObservationType.ItemAdded, .FieldValue = labelNum}

@@ -6,10 +6,12 @@
 ' a kind, then Member=Value pairs of that 001 class). Every answer comes from what it holds (see
 ' Service.vb); subscribed management clients are called back on station changes and service state.
 ' Usage: mono CoreService.exe [--port N] [--seed FILE] [--stdin]   (defaults 8731, seed.txt)
-' It prints "CoreService listening on 127.0.0.1:PORT" once both endpoints are open and runs until
-' killed. With --stdin it reads commands from stdin and ends when stdin closes; the command
-' "restart" drops every issued token and logs every station off, as a restart of the real service
-' would, keeping the data.
+' It prints "CoreService listening on 127.0.0.1:PORT" once both endpoints are open, then a line per
+' station call ("NAME: Operation", or "not authorized: Operation") and per logon/logoff ("logged on:
+' NAME"), and runs until killed. With --stdin it also reads commands from stdin and ends when stdin
+' closes; the command "restart" drops every issued token and logs every station off, as a restart
+' of the real service would, keeping the data (a real restart would also break the clients' open
+' channels, which Mono's client does not notice until a call on them times out).
 Imports System.IO
 Imports System.ServiceModel.Description
 
@@ -41,17 +43,20 @@ Public Module Program
             Return 2
         End Try
 
-        ' Mono's service side holds a pool thread for every open session, and CoreClientControl
-        ' leaves one open per call: without spare threads each new session waits for the pool to grow.
-        Threading.ThreadPool.SetMinThreads(200, 200)
         Dim binding As New NetTcpBinding(SecurityMode.None) With {.SendTimeout = TimeSpan.FromSeconds(10)}
         Dim host As New ServiceHost(svc)
         host.AddServiceEndpoint(GetType(ICoreService), binding, $"net.tcp://127.0.0.1:{port}/Core")
         host.AddServiceEndpoint(GetType(ICoreUIService), binding, $"net.tcp://127.0.0.1:{port}/CoreUI")
-        ' CoreClientControl opens a channel per call and leaves it open, so sessions pile up.
+        ' Mono stops accepting at 10 open sessions by default, and CoreClientControl opens a channel
+        ' per call and leaves it open.
         host.Description.Behaviors.Add(New ServiceThrottlingBehavior With {.MaxConcurrentSessions = 10000,
-                                       .MaxConcurrentCalls = 1000, .MaxConcurrentInstances = 10000})
-        host.Open()
+                                       .MaxConcurrentCalls = 10000, .MaxConcurrentInstances = 10000})
+        Try
+            host.Open()
+        Catch ex As Exception
+            Console.Error.WriteLine("cannot listen on 127.0.0.1:" & port & ": " & ex.Message)
+            Return 1
+        End Try
         Console.WriteLine("CoreService listening on 127.0.0.1:" & port)
         Console.Out.Flush()
 
