@@ -43,4 +43,22 @@ Public Class StationStartTests
         Assert.True(AppConfiguration.Load().Previous_Time_Interval > Date.Today, "window state not saved")
     End Sub
 
+    ''' <summary>
+    ''' J14 needs a serial device Mono can open (a pty refuses its modem-line calls); the machine's
+    ''' first serial port serves where it exists.
+    ''' </summary>
+    <Fact>
+    Public Sub EnabledRepeaterOpensItsSerialPortUntilExit()
+        If Not IO.File.Exists("/dev/ttyS0") Then Return
+        Dim repeater As RenleTro.Communications.SerialConnection
+        Using station As New Station(Sub(c)
+                                         c.BarcodeRepeaterEnabled = True
+                                         c.BarcodeRepeaterComPort = "/dev/ttyS0"
+                                     End Sub)
+            repeater = station.Get(Function() CType(GetType(FrmMain).GetField("_repeaterConnection", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(station.Form), RenleTro.Communications.SerialConnection))
+            Assert.True(repeater.IsConnected)
+        End Using
+        Assert.False(repeater.IsConnected)
+    End Sub
+
 End Class

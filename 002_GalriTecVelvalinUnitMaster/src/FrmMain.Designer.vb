@@ -390,12 +390,12 @@ Partial Class FrmMain
         Me.tcInbound.Groups.Add(Me.tgInbound)
         Me.tcInbound.HorizontalContentAlignment = DevExpress.Utils.HorzAlignment.Near
         Me.tcInbound.ItemPadding = New System.Windows.Forms.Padding(12, 8, 5, 8)
-        Me.tcInbound.Location = New System.Drawing.Point(0, 3)
+        Me.tcInbound.Location = New System.Drawing.Point(0, 36)
         Me.tcInbound.Margin = New System.Windows.Forms.Padding(2)
         Me.tcInbound.MaxId = 1
         Me.tcInbound.Name = "tcInbound"
         Me.tcInbound.Padding = New System.Windows.Forms.Padding(4)
-        Me.tcInbound.Size = New System.Drawing.Size(86, 11)
+        Me.tcInbound.Size = New System.Drawing.Size(1004, 110)
         Me.tcInbound.TabIndex = 163
         Me.tcInbound.Text = "tcInbound"
         Me.tcInbound.VerticalContentAlignment = DevExpress.Utils.VertAlignment.Top
@@ -414,12 +414,12 @@ Partial Class FrmMain
         Me.tcOutbound.AppearanceItem.Normal.Options.UseBackColor = True
         Me.tcOutbound.Groups.Add(Me.tgOutbound)
         Me.tcOutbound.HorizontalContentAlignment = DevExpress.Utils.HorzAlignment.Near
-        Me.tcOutbound.Location = New System.Drawing.Point(0, 20)
+        Me.tcOutbound.Location = New System.Drawing.Point(0, 178)
         Me.tcOutbound.Margin = New System.Windows.Forms.Padding(2)
         Me.tcOutbound.MaxId = 2
         Me.tcOutbound.Name = "tcOutbound"
         Me.tcOutbound.Padding = New System.Windows.Forms.Padding(4)
-        Me.tcOutbound.Size = New System.Drawing.Size(86, 11)
+        Me.tcOutbound.Size = New System.Drawing.Size(1004, 290)
         Me.tcOutbound.TabIndex = 164
         Me.tcOutbound.Text = "​tcOutbound"
         Me.tcOutbound.VerticalContentAlignment = DevExpress.Utils.VertAlignment.Top
