@@ -446,7 +446,7 @@ Partial Class FrmMain
         Me.GroupBox1.Margin = New System.Windows.Forms.Padding(2)
         Me.GroupBox1.Name = "GroupBox1"
         Me.GroupBox1.Padding = New System.Windows.Forms.Padding(2)
-        Me.GroupBox1.Size = New System.Drawing.Size(134, 63)
+        Me.GroupBox1.Size = New System.Drawing.Size(1004, 468)
         Me.GroupBox1.TabIndex = 161
         Me.GroupBox1.TabStop = False
         '
@@ -534,10 +534,10 @@ Partial Class FrmMain
         '
         Me.Label7.BackColor = System.Drawing.SystemColors.Control
         Me.Label7.Font = New System.Drawing.Font("Microsoft Sans Serif", 16.0!)
-        Me.Label7.Location = New System.Drawing.Point(27, 0)
+        Me.Label7.Location = New System.Drawing.Point(265, 33)
         Me.Label7.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
         Me.Label7.Name = "Label7"
-        Me.Label7.Size = New System.Drawing.Size(8, 2)
+        Me.Label7.Size = New System.Drawing.Size(12, 25)
         Me.Label7.TabIndex = 171
         Me.Label7.Text = "-"
         '
@@ -545,29 +545,29 @@ Partial Class FrmMain
         '
         Me.cbOutputProcess.Font = New System.Drawing.Font("Microsoft Sans Serif", 14.0!)
         Me.cbOutputProcess.FormattingEnabled = True
-        Me.cbOutputProcess.Location = New System.Drawing.Point(28, 3)
+        Me.cbOutputProcess.Location = New System.Drawing.Point(280, 30)
         Me.cbOutputProcess.Margin = New System.Windows.Forms.Padding(2)
         Me.cbOutputProcess.Name = "cbOutputProcess"
-        Me.cbOutputProcess.Size = New System.Drawing.Size(20, 31)
+        Me.cbOutputProcess.Size = New System.Drawing.Size(200, 31)
         Me.cbOutputProcess.TabIndex = 170
         '
         'txTicketNum
         '
         Me.txTicketNum.Font = New System.Drawing.Font("Microsoft Sans Serif", 14.0!)
-        Me.txTicketNum.Location = New System.Drawing.Point(80, 3)
+        Me.txTicketNum.Location = New System.Drawing.Point(730, 30)
         Me.txTicketNum.Margin = New System.Windows.Forms.Padding(2)
         Me.txTicketNum.Name = "txTicketNum"
-        Me.txTicketNum.Size = New System.Drawing.Size(14, 30)
+        Me.txTicketNum.Size = New System.Drawing.Size(140, 30)
         Me.txTicketNum.TabIndex = 169
         '
         'Label6
         '
         Me.Label6.BackColor = System.Drawing.SystemColors.Control
         Me.Label6.Font = New System.Drawing.Font("Microsoft Sans Serif", 16.0!)
-        Me.Label6.Location = New System.Drawing.Point(80, 1)
+        Me.Label6.Location = New System.Drawing.Point(705, 33)
         Me.Label6.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
         Me.Label6.Name = "Label6"
-        Me.Label6.Size = New System.Drawing.Size(20, 6)
+        Me.Label6.Size = New System.Drawing.Size(22, 25)
         Me.Label6.TabIndex = 168
         Me.Label6.Text = "#"
         '
@@ -575,10 +575,10 @@ Partial Class FrmMain
         '
         Me.Label2.BackColor = System.Drawing.SystemColors.Control
         Me.Label2.Font = New System.Drawing.Font("Microsoft Sans Serif", 16.0!)
-        Me.Label2.Location = New System.Drawing.Point(13, 1)
+        Me.Label2.Location = New System.Drawing.Point(120, 33)
         Me.Label2.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
         Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(10, 3)
+        Me.Label2.Size = New System.Drawing.Size(25, 25)
         Me.Label2.TabIndex = 167
         Me.Label2.Text = "to"
         '
@@ -586,10 +586,10 @@ Partial Class FrmMain
         '
         Me.labelTree.BackColor = System.Drawing.SystemColors.Control
         Me.labelTree.Font = New System.Drawing.Font("Microsoft Sans Serif", 16.0!)
-        Me.labelTree.Location = New System.Drawing.Point(0, 1)
+        Me.labelTree.Location = New System.Drawing.Point(0, 3)
         Me.labelTree.Margin = New System.Windows.Forms.Padding(2, 0, 2, 0)
         Me.labelTree.Name = "labelTree"
-        Me.labelTree.Size = New System.Drawing.Size(10, 3)
+        Me.labelTree.Size = New System.Drawing.Size(100, 25)
         Me.labelTree.TabIndex = 166
         Me.labelTree.Text = "Show"
         '
@@ -597,19 +597,19 @@ Partial Class FrmMain
         '
         Me.treeUnitRelationships.BackColor = System.Drawing.Color.White
         Me.treeUnitRelationships.Font = New System.Drawing.Font("Microsoft Sans Serif", 25.0!)
-        Me.treeUnitRelationships.Location = New System.Drawing.Point(2, 11)
+        Me.treeUnitRelationships.Location = New System.Drawing.Point(2, 75)
         Me.treeUnitRelationships.Margin = New System.Windows.Forms.Padding(2)
         Me.treeUnitRelationships.Name = "treeUnitRelationships"
-        Me.treeUnitRelationships.Size = New System.Drawing.Size(131, 62)
+        Me.treeUnitRelationships.Size = New System.Drawing.Size(1000, 390)
         Me.treeUnitRelationships.TabIndex = 165
         '
         'btnSearch
         '
         Me.btnSearch.Font = New System.Drawing.Font("Microsoft Sans Serif", 14.0!)
-        Me.btnSearch.Location = New System.Drawing.Point(98, 1)
+        Me.btnSearch.Location = New System.Drawing.Point(880, 25)
         Me.btnSearch.Margin = New System.Windows.Forms.Padding(2)
         Me.btnSearch.Name = "btnSearch"
-        Me.btnSearch.Size = New System.Drawing.Size(14, 5)
+        Me.btnSearch.Size = New System.Drawing.Size(110, 40)
         Me.btnSearch.TabIndex = 164
         Me.btnSearch.Text = "Find"
         '
@@ -617,10 +617,10 @@ Partial Class FrmMain
         '
         Me.dtpEndDate.Font = New System.Drawing.Font("Microsoft Sans Serif", 14.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.dtpEndDate.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
-        Me.dtpEndDate.Location = New System.Drawing.Point(13, 3)
+        Me.dtpEndDate.Location = New System.Drawing.Point(150, 30)
         Me.dtpEndDate.Margin = New System.Windows.Forms.Padding(2)
         Me.dtpEndDate.Name = "dtpEndDate"
-        Me.dtpEndDate.Size = New System.Drawing.Size(12, 29)
+        Me.dtpEndDate.Size = New System.Drawing.Size(110, 29)
         Me.dtpEndDate.TabIndex = 163
         Me.dtpEndDate.Value = New Date(2024, 12, 17, 13, 42, 27, 335)
         '
@@ -628,10 +628,10 @@ Partial Class FrmMain
         '
         Me.dtpStartDate.Font = New System.Drawing.Font("Microsoft Sans Serif", 14.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.dtpStartDate.Format = System.Windows.Forms.DateTimePickerFormat.[Short]
-        Me.dtpStartDate.Location = New System.Drawing.Point(1, 3)
+        Me.dtpStartDate.Location = New System.Drawing.Point(5, 30)
         Me.dtpStartDate.Margin = New System.Windows.Forms.Padding(2)
         Me.dtpStartDate.Name = "dtpStartDate"
-        Me.dtpStartDate.Size = New System.Drawing.Size(12, 29)
+        Me.dtpStartDate.Size = New System.Drawing.Size(110, 29)
         Me.dtpStartDate.TabIndex = 162
         Me.dtpStartDate.Value = New Date(2024, 12, 17, 16, 30, 43, 0)
         '
