@@ -6,9 +6,11 @@ cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 dotnet build UnitMaster.slnx -nologo -v q || { echo "0 passed, 1 failed"; exit 1; }
 if [ -z "${DISPLAY:-}" ]; then
-  Xvfb :97 -screen 0 1600x1000x24 >/dev/null 2>&1 &
+  d=97
+  while [ -e /tmp/.X$d-lock ]; do d=$((d + 1)); done
+  Xvfb :$d -screen 0 1600x1000x24 >/dev/null 2>&1 &
   xvfb=$!
-  export DISPLAY=:97
+  export DISPLAY=:$d
   sleep 1
 fi
 runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
