@@ -12,6 +12,7 @@ dotnet build UnitMaster.slnx -nologo -v q || exit 1
 export MONO_IOMAP=all CORESCANNER_PORT=${CORESCANNER_PORT:-9250}
 pids=""
 trap 'kill $pids 2>/dev/null' EXIT
+trap 'exit 130' INT TERM
 mono stubs/CoreService/bin/Debug/net48/CoreService.exe --port 8731 > core.log 2>&1 & pids="$pids $!"
 mono stubs/ZebraPrinter/bin/Debug/net48/ZebraPrinter.exe --port 9100 --out labels.zpl > printer.log 2>&1 & pids="$pids $!"
 if [ -z "${DISPLAY:-}" ]; then
