@@ -20,7 +20,7 @@ Public Class StationFixture
         Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", IO.Path.Combine(IO.Path.GetTempPath(), "um_config_" & Guid.NewGuid().ToString("N")))
         Dim exe As String = IO.Path.GetFullPath(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../stubs/ZebraPrinter/bin/Debug/net48/ZebraPrinter.exe"))
         Printer = Process.Start(New ProcessStartInfo("mono", $"""{exe}"" --port 9100 --out ""{LabelFile}""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        Printer.StandardOutput.ReadLine()
+        Assert.StartsWith("ZebraPrinter listening", Printer.StandardOutput.ReadLine())
         Probe.Start()
         Assert.True(SpinWait.SpinUntil(Function() Probe.IsConnected, 30000), "probe station did not authenticate")
     End Sub
@@ -39,9 +39,12 @@ Public Class StationFixture
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Probe.ShutdownWithWait(3000)
-        If Not Printer.HasExited Then Printer.Kill()
-        Core.Dispose()
+        Try
+            Probe.ShutdownWithWait(3000)
+        Finally
+            If Not Printer.HasExited Then Printer.Kill()
+            Core.Dispose()
+        End Try
     End Sub
 
 End Class
