@@ -39,31 +39,14 @@ Public Class CoreUIClient : Inherits DuplexClientBase(Of ICoreUIService)
   End Sub
 
   ''' <summary>
-  ''' Under Mono a channel that could not connect tries to connect again when aborted, and throws;
-  ''' an abort never throws.
+  ''' See DuplexChannel: under Mono an abort never throws and Close does not wait a minute.
   ''' </summary>
   Public Shadows Sub Abort()
-    Try
-      MyBase.Abort()
-    Catch ex As Exception
-    End Try
+    AbortQuietly(AddressOf MyBase.Abort)
   End Sub
 
-  ''' <summary>
-  ''' Under Mono a duplex channel's Close sends the end of the session at once, then waits a fixed
-  ''' minute for its receive loop, which never reports back, and throws; there the channel is given
-  ''' a moment and then aborted. Elsewhere this is the usual Close.
-  ''' </summary>
   Public Shadows Sub Close()
-    If Type.GetType("Mono.Runtime") Is Nothing Then
-      MyBase.Close()
-      Return
-    End If
-    Try
-      CType(Me, ICommunicationObject).Close(TimeSpan.FromMilliseconds(100))
-    Catch ex As TimeoutException
-    End Try
-    Abort()
+    If Not CloseOnMono(Me, AddressOf MyBase.Abort) Then MyBase.Close()
   End Sub
 
   ''' <summary>
