@@ -123,7 +123,7 @@ Public Class StationProductionTests
             Scan(station, "320099")
             Dim input = station.WaitDialog(Of FrmInput)()
             station.Act(Sub()
-                            input.txtInput.Text = "75"
+                            input.txtPassword.Text = "75"
                             input.btnOK.PerformClick()
                         End Sub)
             Assert.True(Until(Function() Tiles(station, Function() station.Form.tgInbound).Count = 2))

@@ -1,18 +1,20 @@
 ''' <summary>
-''' Asks the amount of a unit that Core does not know yet; OK returns the typed text in
-''' UserInput.
+''' Asks the amount of a unit that Core does not know yet, on the password prompt's layout in plain
+''' text; OK returns the typed text in UserInput.
 ''' </summary>
 Public Class FrmInput
+    Inherits FrmEnterPassword
 
     Public ReadOnly Property UserInput As String
         Get
-            Return txtInput.Text
+            Return Password
         End Get
     End Property
 
     Public Sub New(Barcode As String)
-        InitializeComponent()
+        Text = "New Unit"
         lblPrompt.Text = "Unit " & Barcode & " is new. Enter its amount:"
+        txtPassword.UseSystemPasswordChar = False
     End Sub
 
 End Class
