@@ -129,10 +129,16 @@ Public Class Station
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If Ui.IsAlive Then
+        Try
+            ' Dialogs that a failed test left open are closed first, newest first, so the form can close.
+            For Each dialog In [Get](Function() Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot Form).Reverse().ToList())
+                Act(Sub() dialog.Close())
+            Next
             Post(Sub() Form.Close())
-            Ui.Join(30000)
-        End If
+        Catch ex As InvalidOperationException
+            ' The form has closed already.
+        End Try
+        Ui.Join(30000)
     End Sub
 
 End Class

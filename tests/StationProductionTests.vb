@@ -132,6 +132,37 @@ Public Class StationProductionTests
         End Using
     End Sub
 
+    Private Shared Function OtherVisibleForms(station As Station) As Integer
+        Return station.Get(Function() Application.OpenForms.Cast(Of Form)().Count(Function(f) f IsNot station.Form AndAlso f.Visible))
+    End Function
+
+    ''' <summary>
+    ''' The device check runs while the scanner is unplugged; once it is back, one scan is one tile.
+    ''' </summary>
+    <Fact>
+    Public Sub J3_AScanAfterTheScannerIsPluggedInAgainCountsOnce()
+        Receive(321001, 100)
+        Using station = Processing("Ultra Sander")
+            Dim before As Integer = Tiles(station, Function() station.Form.tgInbound).Count
+            Dim check = GetType(FrmMain).GetMethod("CheckDeviceStatus", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Try
+                CoreScannerPort.Send("#detach")
+                Assert.True(Until(Function() station.Get(Function() station.Form.lblBarcodeStatus.BackColor) = Color.Red))
+                For i = 1 To 3
+                    station.Act(Sub() check.Invoke(station.Form, {Nothing, EventArgs.Empty}))
+                Next
+            Finally
+                CoreScannerPort.Send("#attach")
+            End Try
+            Assert.True(Until(Function() station.Get(Function() station.Form.lblBarcodeStatus.BackColor) = Color.LimeGreen))
+            CoreScannerPort.Send("321001")
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgInbound).Count = before + 1))
+            Thread.Sleep(2000)
+            Assert.Equal(before + 1, Tiles(station, Function() station.Form.tgInbound).Count)
+            Assert.Equal(0, OtherVisibleForms(station))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub J4_RemovingAnInboundTileTakesTheUnitOut()
         Receive(330001, 240)
@@ -202,6 +233,26 @@ Public Class StationProductionTests
             Assert.True(Until(Function() station.Get(Function() station.Form.tgOutbound.Items.Count = 2 AndAlso CType(station.Form.tgOutbound.Items(1), TileItem).Checked)))
             Assert.Equal(0, station.Get(Function() station.Form.MaterialAmtLeft))
             Assert.Equal("466", Ticket((CInt(expected) + 1).ToString("000000")).BF)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J6_RemovingAQueuedOutboundTileTakesItOffTheQueue()
+        Receive(341001, 200)
+        Using station = Processing("Board Line")
+            Scan(station, "341001")
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgInbound).Count = 1))
+            Dim dlg = CreateOutbound(station, New Dictionary(Of String, String) From {{"Finished Goods?", "Rough Trim"}, {"LF", "24"}})
+            station.Post(Sub() dlg.btnCreate.PerformClick())
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgOutbound).Count = 1))
+            Dim tile = Tiles(station, Function() station.Form.tgOutbound)(0)
+            station.Post(Sub() tile.PerformItemClick())
+            Dim ticketForm = station.WaitDialog(Of FrmTicket)()
+            station.Act(Sub() ticketForm.btnRemove.PerformClick())
+            Assert.True(Until(Function() Tiles(station, Function() station.Form.tgOutbound).Count = 0))
+            Thread.Sleep(1000)
+            Assert.Equal(0, station.Get(Function() station.Form.PrintQueue.Count))
+            Assert.Equal(0, OtherVisibleForms(station))
         End Using
     End Sub
 

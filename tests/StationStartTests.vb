@@ -44,12 +44,12 @@ Public Class StationStartTests
     End Sub
 
     ''' <summary>
-    ''' J14 needs a serial device Mono can open (a pty refuses its modem-line calls); the machine's
-    ''' first serial port serves where it exists.
+    ''' J14 needs a serial device Mono can open (a pty refuses its modem-line calls): the machine's
+    ''' first serial port.
     ''' </summary>
     <Fact>
     Public Sub EnabledRepeaterOpensItsSerialPortUntilExit()
-        If Not IO.File.Exists("/dev/ttyS0") Then Return
+        Assert.True(IO.File.Exists("/dev/ttyS0"), "J14 needs the serial device /dev/ttyS0")
         Dim repeater As RenleTro.Communications.SerialConnection
         Using station As New Station(Sub(c)
                                          c.BarcodeRepeaterEnabled = True

@@ -200,6 +200,8 @@ Partial Public Class FrmMain
     End Sub
     Private Sub InitBarcodeScanner()
         Try
+            ' The engine being replaced is closed, so that only one engine delivers each scan.
+            If _barcodeEngine IsNot Nothing Then ShutdownBarcodeEngine()
             _barcodeEngine = New BarcodeEngine
 
             _barcodeEngine.Open()

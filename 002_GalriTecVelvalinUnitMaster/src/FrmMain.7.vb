@@ -22,7 +22,7 @@ Partial Public Class FrmMain
             Dim LabelTileMap As New Dictionary(Of VelvalinLabel, VelvalinLabel)
             Dim DupLabelOrigDetails As New Dictionary(Of VelvalinLabel, VelvalinLabel)
 
-            For Each LabelQueued As VelvalinLabel In PrintQueue
+            For Each LabelQueued As VelvalinLabel In PrintQueue.ToList() ' a copy: Remove in FrmTicket takes the label out of PrintQueue
                 ' Reference comparison: only the exact object stored in the tile's Tag matches,
                 ' not an equal copy.
                 If LabelQueued Is aEv.Tag Then

@@ -67,9 +67,14 @@ Namespace Logger
 
         Private Shared ReadOnly Loggers As New List(Of LoggerBase)
 
+        ''' <summary>
+        ''' Takes the place of the logger of the same kind, so each message is written once, at
+        ''' the level last added.
+        ''' </summary>
         Public Shared Sub Add(Logger As LoggerBase)
             SyncLock Loggers
-                If Not Loggers.Contains(Logger) Then Loggers.Add(Logger)
+                Loggers.RemoveAll(Function(l) l.GetType() Is Logger.GetType())
+                Loggers.Add(Logger)
             End SyncLock
         End Sub
 

@@ -3,13 +3,14 @@ Imports System.Threading
 Namespace Threading
 
     ''' <summary>
-    ''' A thread-safe FIFO of bounded size. WaitDequeue is signalled while items are waiting.
+    ''' A thread-safe FIFO of bounded size. WaitDequeue is signalled once per Enqueue: the
+    ''' wait that it ends takes the signal, so a waiter drains the queue after each wake.
     ''' </summary>
     Public Class BlockingQueue(Of T)
 
         Private ReadOnly _items As New Queue(Of T)
         Private ReadOnly _capacity As Integer
-        Private ReadOnly _available As New ManualResetEvent(False)
+        Private ReadOnly _available As New AutoResetEvent(False)
 
         Public Sub New()
             Me.New(Integer.MaxValue)
@@ -63,9 +64,7 @@ Namespace Threading
         Public Function Dequeue() As T
             SyncLock _items
                 If _items.Count = 0 Then Return Nothing
-                Dim item As T = _items.Dequeue()
-                If _items.Count = 0 Then _available.Reset()
-                Return item
+                Return _items.Dequeue()
             End SyncLock
         End Function
 
