@@ -102,6 +102,16 @@ Public Class CoreClientTests
             Assert.Equal("RM1", back.TicketResponse.ItemCode)
             Assert.Equal("120", back.TicketResponse.BF)
             Assert.Equal("Red Oak", back.TicketResponse.Species)
+            ' Each call closes its own channel once answered, so more calls than the ten sessions the
+            ' service keeps open by default all get through.
+            Dim answered As Integer = 0
+            Dim calls As Task = Task.Run(Sub()
+                                             Dim again As CoreTicketLogResponse = Nothing
+                                             While answered < 12 AndAlso client.TicketLog_GetByLabelNum("300001", again)
+                                                 answered += 1
+                                             End While
+                                         End Sub)
+            Assert.True(calls.Wait(30000) AndAlso answered = 12, answered & " of 12 calls answered")
             ' Shutting down logs the station off and closes its channel without waiting out Mono's close.
             Dim logoffs As Integer = Core.Count("logged off: UnitMaster 1")
             Assert.True(client.ShutdownWithWait(5000))

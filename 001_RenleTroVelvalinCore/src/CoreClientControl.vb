@@ -46,6 +46,11 @@ Public Class CoreClientControl
     Private _OurSerialNumber As String
     Private _OurSerialNumberEncoded As String
     Private _AuthRsp As CoreAuthResponse
+    ''' <summary>
+    ''' Guards _AuthRsp and _AuthToken; _AuthRsp itself is replaced inside the lock, so it can't be
+    ''' the lock.
+    ''' </summary>
+    Private ReadOnly _AuthLock As New Object
     Private _AuthToken As String
     Private _EncryptedSerialNumber As String
     Private _LastErrorCode As ErrorCode
@@ -283,11 +288,11 @@ Public Class CoreClientControl
 
     ''' <summary>
     ''' This is the pattern every service call below follows. It creates its own CoreClient on
-    ''' the shared InstanceContext and endpoint. When not authenticated it returns a
-    ''' NotAuthorized reply without calling the service. On NotAuthorized it re-authenticates
-    ''' and retries once with the fresh token. Any exception aborts this client and drops the
-    ''' main connection so ThreadMain reconnects. reply is never Nothing on return, and the
-    ''' result equals Not reply.IsError.
+    ''' the shared InstanceContext and endpoint, and closes it after the call. When not
+    ''' authenticated it returns a NotAuthorized reply without calling the service. On
+    ''' NotAuthorized it re-authenticates and retries once with the fresh token. Any exception
+    ''' aborts this client and drops the main connection so ThreadMain reconnects. reply is never
+    ''' Nothing on return, and the result equals Not reply.IsError.
     ''' </summary>
     Public Function TicketLog_Insert(ByVal pTicketLog As VelvalinLabel, ByRef reply As CoreResponse) As Boolean
         Dim client As CoreClient = New CoreClient(_ClientContext, _EndPoint)
@@ -304,6 +309,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             ' Aborts rather than closes, since the channel may already be faulted.
             client.Abort()
@@ -337,6 +343,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreTicketLogResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -365,6 +372,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreTicketLogResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -393,6 +401,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreFGItemCodeLogResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -422,6 +431,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -447,6 +457,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -475,6 +486,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreUnitMasterResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -500,6 +512,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreUnitMasterResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -528,6 +541,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreUnitMasterResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -553,6 +567,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreMachineCenterResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -578,6 +593,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreMachineCenterResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -606,6 +622,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -631,6 +648,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -656,6 +674,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreProductionRunMasterResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -684,6 +703,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -709,6 +729,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -734,6 +755,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreTableMasterResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -759,6 +781,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreTableMasterResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -784,6 +807,7 @@ Public Class CoreClientControl
             Else
                 reply = New CoreTableMasterResponse(ErrorCode.NotAuthorized, MessageTable.StringTable.GetString(1662))
             End If
+            client.Close()
         Catch exp As Exception
             client.Abort()
             DisconnectCoreSvc()
@@ -836,8 +860,7 @@ Public Class CoreClientControl
 
         Dim Shutdown As Boolean = False
         Dim LastAuthStatus As Boolean = False
-        ' ThreadMain changes this to ObsThreadDelay only on a connected pass and never sets it
-        ' lower.
+        ' ObsThreadDelay on a connected pass; back to the retry delay once the connection is lost.
         Dim WaitMS As Integer = SERVER_FAULT_RETRY_DELAY
 
         Dim sw As New Stopwatch
@@ -896,6 +919,7 @@ Public Class CoreClientControl
                         ' repeat on every pass.
                         If LastAuthStatus Then
                             sw = Stopwatch.StartNew
+                            WaitMS = SERVER_FAULT_RETRY_DELAY
 
                             RaiseEvent ConnectionStatusChanged(Me, False)
 
@@ -1083,8 +1107,7 @@ Public Class CoreClientControl
                     End If
 
                     ' While connected WaitMS is 15000, so a quiet connection still resends
-                    ' station status about every 15 seconds as a heartbeat. After the first
-                    ' connected pass WaitMS stays at 15000 even while disconnected.
+                    ' station status about every 15 seconds as a heartbeat.
                     If WaitHandle.WaitAny(WaitHandles, WaitMS, False) = WaitHandle.WaitTimeout Then
 
                         If IsConnected Then
@@ -1142,7 +1165,7 @@ Public Class CoreClientControl
 
         Dim ret As Boolean
 
-        SyncLock _AuthRsp
+        SyncLock _AuthLock
             ret = (_AuthRsp IsNot Nothing AndAlso Not _AuthRsp.IsError)
         End SyncLock
 
@@ -1210,7 +1233,7 @@ Public Class CoreClientControl
             ' actually differs from the previous attempt.
             Dim prevError As ErrorCode = _AuthRsp.ErrCode
 
-            SyncLock _AuthRsp
+            SyncLock _AuthLock
 
                 AppLogger.LogMsg(LogLevel.INFO, MessageTable.StringTable.GetString(3870), _Client.Endpoint.Address.ToString, _OurSerialNumberEncoded)
 

@@ -60,15 +60,19 @@ Public Class CoreUIClientControl : Inherits ThreadManager
     End Try
     Return New List(Of StationInfo)
   End Function
-  Public Sub UpdateStationList()
+  ''' <summary>
+  ''' False when disconnected, on failure, or when the service did not update its list.
+  ''' </summary>
+  Public Function UpdateStationList() As Boolean
     Try
       If IsConnected Then
-        Call KrakenClient.UpdateStationList()
+        Return KrakenClient.UpdateStationList()
       End If
     Catch ex As Exception
 
     End Try
-  End Sub
+    Return False
+  End Function
 
   ''' <summary>
   ''' Returns Nothing, not an empty list, when disconnected or on failure.
@@ -116,6 +120,7 @@ Public Class CoreUIClientControl : Inherits ThreadManager
         If Not IsConnected Then
           If bConnected Then
             oWatch = Stopwatch.StartNew
+            nSleepTime = INTERVAL_DISCONNECTED
             RaiseEvent ConnectionStatusChanged(Me, False)
             bConnected = False
           End If

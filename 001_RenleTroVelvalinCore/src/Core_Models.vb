@@ -112,16 +112,16 @@ Public Class CoreClient
         Return MyBase.Channel.UnitMaster_Update(AuthToken, pUnitMaster)
     End Function
 
-    Public Function UnitMaster_GetByInboundUnit(AuthToken As String, OutboundUnit As Long) As CoreUnitMasterResponse Implements ICoreService.UnitMaster_GetByInboundUnit
-        Return MyBase.Channel.UnitMaster_GetByInboundUnit(AuthToken, OutboundUnit)
+    Public Function UnitMaster_GetByInboundUnit(AuthToken As String, InboundUnit As Long) As CoreUnitMasterResponse Implements ICoreService.UnitMaster_GetByInboundUnit
+        Return MyBase.Channel.UnitMaster_GetByInboundUnit(AuthToken, InboundUnit)
     End Function
 
     ''' <summary>
-    ''' The outbound unit goes first and the inbound unit second. Callers must keep that order
-    ''' because both are Long and a swap still compiles.
+    ''' The inbound unit goes first and the outbound unit second, as in the contract. Callers must
+    ''' keep that order because both are Long and a swap still compiles.
     ''' </summary>
-    Public Function UnitMaster_GetByInboundAndOutboundUnit(AuthToken As String, OutboundUnit As Long, InboundUnit As Long) As CoreUnitMasterResponse Implements ICoreService.UnitMaster_GetByInboundAndOutboundUnit
-        Return MyBase.Channel.UnitMaster_GetByInboundAndOutboundUnit(AuthToken, OutboundUnit, InboundUnit)
+    Public Function UnitMaster_GetByInboundAndOutboundUnit(AuthToken As String, InboundUnit As Long, OutboundUnit As Long) As CoreUnitMasterResponse Implements ICoreService.UnitMaster_GetByInboundAndOutboundUnit
+        Return MyBase.Channel.UnitMaster_GetByInboundAndOutboundUnit(AuthToken, InboundUnit, OutboundUnit)
     End Function
 
     ''' <summary>

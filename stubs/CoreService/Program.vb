@@ -47,10 +47,6 @@ Public Module Program
         Dim host As New ServiceHost(svc)
         host.AddServiceEndpoint(GetType(ICoreService), binding, $"net.tcp://127.0.0.1:{port}/Core")
         host.AddServiceEndpoint(GetType(ICoreUIService), binding, $"net.tcp://127.0.0.1:{port}/CoreUI")
-        ' Mono stops accepting at 10 open sessions by default, and CoreClientControl opens a channel
-        ' per call and leaves it open.
-        host.Description.Behaviors.Add(New ServiceThrottlingBehavior With {.MaxConcurrentSessions = 10000,
-                                       .MaxConcurrentCalls = 10000, .MaxConcurrentInstances = 10000})
         Try
             host.Open()
         Catch ex As Exception

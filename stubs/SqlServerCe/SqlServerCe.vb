@@ -7,7 +7,7 @@ Imports Mono.Data.Sqlite
 
 Namespace System.Data.SqlServerCe
 
-    Public Class SqlCeEngine
+    Public Class SqlCeEngine : Implements IDisposable
         Private ReadOnly _connectionString As String
 
         Public Sub New(ConnectionString As String)
@@ -18,6 +18,9 @@ Namespace System.Data.SqlServerCe
             Dim file As String = New SqliteConnectionStringBuilder(_connectionString).DataSource
             If IO.File.Exists(file) Then Throw New InvalidOperationException("The database file already exists: " & file)
             SqliteConnection.CreateFile(file)
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
         End Sub
     End Class
 

@@ -81,10 +81,11 @@ Friend Class TagObservationStore
             TableList = Nothing
             Try
                 TableList = New List(Of String)
-                Dim rd As IDataReader = ExecuteQuery(SQL_LIST_TABLES)
-                While rd.Read()
-                    TableList.Add(SqlCeConnectionManager.GetStringValue(rd(SQLTABLEFIELDTABLENAME), "", True))
-                End While
+                Using rd As IDataReader = ExecuteQuery(SQL_LIST_TABLES)
+                    While rd.Read()
+                        TableList.Add(SqlCeConnectionManager.GetStringValue(rd(SQLTABLEFIELDTABLENAME), "", True))
+                    End While
+                End Using
                 Return True
             Catch ex As Exception
                 AppLogger.LogMsg(LogLevel.ERR, "Error while listing tables. Exception {0}", ex)
@@ -102,10 +103,11 @@ Friend Class TagObservationStore
             Entries = Nothing
             Try
                 Entries = New List(Of String)
-                Dim rd As IDataReader = ExecuteQuery(String.Format(SQL_INFO_TABLES, AsValueString(TableName, 128, False)))
-                While rd.Read()
-                    Entries.Add(SqlCeConnectionManager.GetStringValue(rd(""), "", True))
-                End While
+                Using rd As IDataReader = ExecuteQuery(String.Format(SQL_INFO_TABLES, AsValueString(TableName, 128, False)))
+                    While rd.Read()
+                        Entries.Add(SqlCeConnectionManager.GetStringValue(rd(SQLTABLEFIELDTABLENAME), "", True))
+                    End While
+                End Using
                 Return True
             Catch ex As Exception
                 AppLogger.LogMsg(LogLevel.ERR, "Error while listing tables. Exception {0}", ex)
@@ -164,6 +166,7 @@ Friend Class TagObservationStore
 
                 Dim engine As SqlCeEngine = New SqlCeEngine(ConnectString)
                 engine.CreateDatabase()
+                engine.Dispose()
 
                 ' Create the tables...
                 Dim conn As SqlCeConnection = New SqlCeConnection(ConnectString)
