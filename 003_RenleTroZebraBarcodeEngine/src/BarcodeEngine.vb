@@ -216,7 +216,7 @@ Public Class BarcodeEngine
             End Try
         End If
 
-        Return lastErrorCode = 0
+        Return isOpened AndAlso lastErrorCode = 0
     End Function
 
     ''' <summary>
@@ -241,7 +241,7 @@ Public Class BarcodeEngine
 
         End If
 
-        Return lastErrorCode = 0
+        Return isOpened AndAlso lastErrorCode = 0
     End Function
 
 #End Region

@@ -58,11 +58,11 @@ Public Class CMDSetAction
 
     ''' <summary>
     ''' This builds the string by hand, so the serializer attributes play no part here. The
-    ''' action goes out as its integer; scanner 1 with an action valued 5 gives
-    ''' &lt;scannerID&gt;1&lt;/scannerID&gt;&lt;action&gt;5&lt;/action&gt;.
+    ''' action goes out as its integer in the argument list; scanner 1 with an action valued 5 gives
+    ''' &lt;scannerID&gt;1&lt;/scannerID&gt;&lt;cmdArgs&gt;&lt;arg-int&gt;5&lt;/arg-int&gt;&lt;/cmdArgs&gt;.
     ''' </summary>
     Public Function GetXml() As String
-        Return String.Format("<inArgs><scannerID>{0}</scannerID><action>{1}</action></inArgs>", Me.scannerID, CInt(Action))
+        Return String.Format("<inArgs><scannerID>{0}</scannerID><cmdArgs><arg-int>{1}</arg-int></cmdArgs></inArgs>", Me.scannerID, CInt(Action))
     End Function
 
 
@@ -186,10 +186,10 @@ Public Class CMDDeviceSwitchHostMode
 
     ''' <summary>
     ''' Booleans format as True or False. HostMode is inserted already wrapped in arg-string
-    ''' tags, so newMode holds a nested element.
+    ''' tags, as the first of the three arguments.
     ''' </summary>
     Public Function GetXml() As String
-        Return String.Format("<inArgs><scannerID>{0}</scannerID><newMode>{1}</newMode><silentSwitch>{2}</silentSwitch><permChange>{3}</permChange></inArgs>", Me.scannerID, Me.HostMode, Me.SilentSwitch, Me.PermChange)
+        Return String.Format("<inArgs><scannerID>{0}</scannerID><cmdArgs>{1}<arg-bool>{2}</arg-bool><arg-bool>{3}</arg-bool></cmdArgs></inArgs>", Me.scannerID, Me.HostMode, Me.SilentSwitch, Me.PermChange)
     End Function
 End Class
 

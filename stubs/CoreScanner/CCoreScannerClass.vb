@@ -10,7 +10,9 @@
 '   ImageEvent (type 1) with a PNG of bars, 120x40 pixels times the requested size 1/2/3; claim 1500,
 '   release 1501, AIM 2002/2003, trigger 2011/2012, scan disable/enable 2013/2014, defaults 2015,
 '   reboot 2019, set action 6000 and host mode 6200 answer status 0 for the simulated scanner's
-'   scannerID and 1 for any other. Other opcodes, or any call on a closed instance, answer 1.
+'   scannerID and 1 for any other; 6000 and 6200 also answer 1 without their arguments in cmdArgs
+'   (6000 an arg-int, 6200 an arg-string and two arg-bool). Other opcodes, or any call on a closed
+'   instance, answer 1.
 ' - GetScanners answers scanners/scanner with the simulated scanner.
 ' - Each text line received on the port raises BarcodeEvent on every open instance registered for
 '   barcodes: datalabel holds the characters as space-separated hex ("AB" gives "41 42"), datatype 3
@@ -79,6 +81,9 @@ Public Class CCoreScannerClass
                 status = 0
                 RaiseEvent ImageEvent(1, opcode, CShort(png.Length), png, result)
             ElseIf ScannerCommands.Contains(opcode) AndAlso Attached AndAlso args.Element("scannerID")?.Value = CStr(ScannerId) Then
+                Dim given As String() = If(args.Element("cmdArgs")?.Elements().Select(Function(a) a.Name.LocalName).ToArray(), {})
+                If opcode = 6000 AndAlso Not given.SequenceEqual({"arg-int"}) Then Return
+                If opcode = 6200 AndAlso Not given.SequenceEqual({"arg-string", "arg-bool", "arg-bool"}) Then Return
                 status = 0
             End If
         Catch ex As Exception
