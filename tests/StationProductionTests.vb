@@ -262,6 +262,16 @@ Public Class StationProductionTests
         Assert.True(Stand.Probe.ProductionRunMaster_Insert(New ProductionRunMaster With {.ProdRun = "E-1", .MachineID = "UM01", .MachineCenter = "Eventory",
                                                            .Status = "Active", .OpenDate = Now, .InboundUnits = "", .OutboundUnits = "", .User = ""}, r))
         Using station = Processing("Partner")
+            ' A run whose own update fails is reported, and its pair stays open.
+            Dim run = station.Get(Function() CType(GetType(FrmMain).GetField("_productionRun", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(station.Form), ProductionRunMaster))
+            Dim number As String = run.ProdRun
+            run.ProdRun = "Run #: 999"
+            station.Post(Sub() station.Form.btnEndProdRun.PerformClick())
+            Assert.Contains("was not closed properly", station.AnswerMessage())
+            Assert.Equal(FrmMain.SysState.Processing, station.State)
+            Assert.Equal("Active", Stand.LatestRun("Eventory").Status)
+            run.ProdRun = number
+
             station.Act(Sub() station.Form.btnEndProdRun.PerformClick())
             Assert.True(station.WaitState(FrmMain.SysState.Summary))
             Assert.Equal("Closed", Stand.LatestRun("Partner").Status)
@@ -321,7 +331,31 @@ Public Class StationProductionTests
     End Sub
 
     ''' <summary>
-    ''' The item code each center builds from the same entries; and the 5–6 digit ticket rule.
+    ''' Opens FrmOutboundCreate for the center as FrmMain does (a center Core doesn't hold is made
+    ''' here), fills its rows by their labels, presses Create and returns the label it queued.
+    ''' </summary>
+    Private Function CreateAt(station As Station, center As String, entries As Dictionary(Of String, String)) As VelvalinLabel
+        Dim rsp As CoreMachineCenterResponse = Nothing
+        Stand.Probe.MachineCenterInfo_GetByMachineCenter(center, rsp)
+        Dim mc As MachineCenter = If(rsp.MachineCenterList?.FirstOrDefault(), New MachineCenter With {.CenterCode = center, .InputQuantityUnit = "BF", .OutputQuantityUnit = "BF", .ItemCodes = "No"})
+        Dim queued As Integer = station.Get(Function() station.Form.PrintQueue.Count)
+        Dim dlg = station.Get(Function() New FrmOutboundCreate(station.Form, mc, Stand.LatestRun("Cut-Off Saw"), New List(Of FGItemCode)))
+        station.Post(Sub() dlg.ShowDialog())
+        station.WaitDialog(Of FrmOutboundCreate)()
+        station.Act(Sub()
+                        For Each row As DataGridViewRow In dlg.dgvInputs.Rows.Cast(Of DataGridViewRow)().ToList()
+                            Dim label As String = CStr(row.Cells(0).Value)
+                            If label IsNot Nothing AndAlso entries.ContainsKey(label) Then row.Cells(1).Value = entries(label)
+                        Next
+                    End Sub)
+        station.Post(Sub() dlg.btnCreate.PerformClick())
+        Assert.True(Until(Function() station.Get(Function() station.Form.PrintQueue.Count) = queued + 1), center)
+        Return station.Get(Function() station.Form.PrintQueue.Last())
+    End Function
+
+    ''' <summary>
+    ''' The item code each center builds from the same entries; Flooring's lineal feet from board
+    ''' feet; whole numbers only in the length details; and the 5–6 digit ticket rule.
     ''' </summary>
     <Fact>
     Public Sub ItemCodesFollowTheCenterAndTicketsHaveFiveOrSixDigits()
@@ -330,25 +364,24 @@ Public Class StationProductionTests
             Scan(station, "360001")
             Assert.True(Until(Function() Tiles(station, Function() station.Form.tgInbound).Count = 1))
             Dim entries As New Dictionary(Of String, String) From {{"Finished Goods?", "Rough Trim"}, {"Priority?", "High"}, {"Box Height", "AS1"},
-                {"Width", "5"}, {"Lengths", "8"}, {"Common Length", "8"}, {"PCs", "1"}}
-            Dim expected As New Dictionary(Of String, String) From {{"Rough Mill", "HighR50008"}, {"Cut-Off Saw", "HighR5000NO_LEN"}, {"High Speed", "HighRAS1_5000X_8LML"}}
-            Dim run = Stand.LatestRun("Cut-Off Saw")
+                {"Width", "5"}, {"Lengths", "8"}, {"Common Length", "8"}, {"PCs", "1"}, {"LF", "24"}}
+            Dim expected As New Dictionary(Of String, String) From {{"Rough Mill", "HighR50008"}, {"Cut-Off Saw", "HighR5000NO_LEN"},
+                {"High Speed", "HighRAS1_5000X_8LML"}, {"Rough Mill i", "HighR50008_RI"}}
             For Each center In expected.Keys
-                Dim rsp As CoreMachineCenterResponse = Nothing
-                Stand.Probe.MachineCenterInfo_GetByMachineCenter(center, rsp)
-                Dim queued As Integer = station.Get(Function() station.Form.PrintQueue.Count)
-                Dim dlg = station.Get(Function() New FrmOutboundCreate(station.Form, rsp.MachineCenterList(0), run, New List(Of FGItemCode)))
-                station.Post(Sub() dlg.ShowDialog())
-                station.WaitDialog(Of FrmOutboundCreate)()
-                station.Act(Sub()
-                                For Each row As DataGridViewRow In dlg.dgvInputs.Rows.Cast(Of DataGridViewRow)().ToList()
-                                    Dim label As String = CStr(row.Cells(0).Value)
-                                    If label IsNot Nothing AndAlso entries.ContainsKey(label) Then row.Cells(1).Value = entries(label)
-                                Next
-                            End Sub)
-                station.Post(Sub() dlg.btnCreate.PerformClick())
-                Assert.True(Until(Function() station.Get(Function() station.Form.PrintQueue.Count) = queued + 1), center)
-                Assert.Equal(expected(center), station.Get(Function() station.Form.PrintQueue.Last().ItemCode))
+                Assert.Equal(expected(center), CreateAt(station, center, entries).ItemCode)
+            Next
+
+            ' 100 BF at 4 in wide, SBCDT (2) thick, is 100 x 12 / (4 x 2) = 150 LF.
+            Assert.Equal("150", CreateAt(station, "Flooring / Lateral Crosscut", New Dictionary(Of String, String) From {
+                {"Finished Goods?", "SBCDT"}, {"BDFT", "100"}, {"Width", "4"}, {"LF", ""}}).LF)
+
+            ' Length details refuse text that only starts with a digit.
+            Dim details = station.Get(Function() New FrmFGOutboundDetails("000001"))
+            For Each typed In {"12", "12ab", ""}
+                Dim check = CType(Activator.CreateInstance(GetType(DataGridViewCellValidatingEventArgs), Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance,
+                                                           Nothing, {0, 0, CObj(typed)}, Nothing), DataGridViewCellValidatingEventArgs)
+                station.Act(Sub() GetType(DataGridView).GetMethod("OnCellValidating", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(details.dgvInputs, {check}))
+                Assert.Equal(typed = "12ab", check.Cancel)
             Next
             For Each ticketNumber In {"12345", "123456"}
                 Assert.True(station.Get(Function() station.Form.IsFiveOrSixDigitNumber(ticketNumber)))

@@ -22,8 +22,10 @@ Public Class FrmFGOutboundDetails
             For Each row As DataGridViewRow In dgvInputs.Rows.Cast(Of DataGridViewRow).ToList()
                 If row.Cells(0).Value <> "" And row.Cells(1).Value <> "" Then
                     ' Lineal feet is length times pieces, e.g. 12 x 50 = 600. Every filled row is
-                    ' recomputed on any cell change.
+                    ' recomputed on any cell change, and a row missing either is cleared.
                     row.Cells(2).Value = row.Cells(0).Value * row.Cells(1).Value
+                ElseIf row.Cells(2).Value IsNot Nothing Then
+                    row.Cells(2).Value = Nothing
                 End If
             Next
         Catch ex As Exception
@@ -38,7 +40,7 @@ Public Class FrmFGOutboundDetails
             If e.FormattedValue IsNot Nothing Then
                 If Not Int32.TryParse(Convert.ToString(e.FormattedValue), value) Then
 
-                    If Not Char.IsDigit(e.FormattedValue) And e.FormattedValue <> "" Then
+                    If Not Convert.ToString(e.FormattedValue).All(AddressOf Char.IsDigit) And e.FormattedValue <> "" Then
                         ' Non-numeric text is refused, but an emptied cell is let through.
                         e.Cancel = True
                     End If

@@ -444,7 +444,7 @@ Partial Public Class FrmMain
                     lblUMUsed.Text = "Sq ft produced: " + TotalOutput.ToString() + " " + mMachineCenter.OutputQuantityUnit
                 ElseIf mMachineCenter.OutputQuantityUnit = "lf" Or mMachineCenter.OutputQuantityUnit = "feet" Then
                     TotalOutput += CInt(VelvalinLabel.LF)
-                    lblUMUsed.Text = "Sq ft produced: " + TotalOutput.ToString() + " " + mMachineCenter.OutputQuantityUnit
+                    lblUMUsed.Text = "Lineal ft produced: " + TotalOutput.ToString() + " " + mMachineCenter.OutputQuantityUnit
 
                 End If
 

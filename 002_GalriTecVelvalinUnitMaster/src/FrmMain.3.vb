@@ -212,9 +212,8 @@ Partial Public Class FrmMain
             ' With no printer control, the printer label is left as it is.
             If _printerControl IsNot Nothing Then
                 If _printerControl.IsConnected Then
-                    ' A label that is already red is not turned green here, even when IsConnected
-                    ' becomes True.
-                    If lblPrinterStatus.BackColor <> Color.Red Then
+                    ' A label that is already green is left as it is.
+                    If lblPrinterStatus.BackColor <> Color.LimeGreen Then
                         lblPrinterStatus.Text = "Printer: Connected"
                         lblPrinterStatus.ForeColor = Color.Black
                         lblPrinterStatus.BackColor = Color.LimeGreen
@@ -281,14 +280,15 @@ Partial Public Class FrmMain
     End Function
     Private Function IsHostReachable(ByVal ip As String) As Boolean
         Try
-            Dim pinger As System.Net.NetworkInformation.Ping = New System.Net.NetworkInformation.Ping()
-            Dim reply As System.Net.NetworkInformation.PingReply
-            ' The trimmed address gets a single ping with a 5000 ms timeout.
-            reply = pinger.Send(ip.Trim(), 5000)
-            If reply.Status = System.Net.NetworkInformation.IPStatus.Success Then
-                Return True
-            End If
-            Return False
+            Using pinger As System.Net.NetworkInformation.Ping = New System.Net.NetworkInformation.Ping()
+                Dim reply As System.Net.NetworkInformation.PingReply
+                ' The trimmed address gets a single ping with a 5000 ms timeout.
+                reply = pinger.Send(ip.Trim(), 5000)
+                If reply.Status = System.Net.NetworkInformation.IPStatus.Success Then
+                    Return True
+                End If
+                Return False
+            End Using
         Catch ex As Exception
             ' After the message is shown, the function returns the default value False.
             RenleTro.Windows.Forms.BigMessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1, 0)
@@ -308,9 +308,9 @@ Partial Public Class FrmMain
                 If App.Configuration.MachineCenter = "" Then
                     Dim rng As New Random()
                     ' This runs only when no machine center is configured yet. The pick is written
-                    ' to the configuration, so later starts reuse it. With a single center,
-                    ' Next(0, 0) returns 0.
-                    Dim randomIndex As Integer = rng.Next(0, _machineCenters.Count - 1)
+                    ' to the configuration, so later starts reuse it. The upper bound is exclusive,
+                    ' so every center can be picked.
+                    Dim randomIndex As Integer = rng.Next(0, _machineCenters.Count)
                     App.Configuration.MachineCenter = _machineCenters(randomIndex).MachineCenter
                     App.Configuration.Write()
                 End If

@@ -113,7 +113,7 @@ Partial Public Class FrmMain
                     TotalInput = 0.0
                     TotalOutput = 0.0
 
-                    lblUMUsed.Text = My.Resources.Main_SM_lblUMUsed_Text__6 & mMachineCenter.InputQuantityUnit
+                    lblUMAvailable.Text = My.Resources.Main_SM_lblUMUsed_Text__6 & mMachineCenter.InputQuantityUnit
                     lblUMUsed.Text = My.Resources.Main_SM_lblUMUsed_Text__9 & mMachineCenter.OutputQuantityUnit
 
                     ' Formats the current time with the resource pattern and parses it back, so
@@ -257,9 +257,11 @@ Partial Public Class FrmMain
             RemoveHandler _printerControl.StatusChange, AddressOf Me.OnPrinterStatusChanged
 
             _printerControl?.ShutdownWithWait(2000)
-            ' This loop has no upper bound, so StopPrinter blocks its caller, polling every 500 ms
-            ' beyond each 2500 ms wait, until the control reports shutdown.
-            While _printerControl IsNot Nothing AndAlso Not _printerControl.WaitForShutdown(2500)
+            ' Polls every 500 ms beyond each 2500 ms wait, three times at most, until the control
+            ' reports shutdown.
+            Dim waits As Integer = 0
+            While _printerControl IsNot Nothing AndAlso waits < 3 AndAlso Not _printerControl.WaitForShutdown(2500)
+                waits += 1
                 Thread.Sleep(500)
             End While
 

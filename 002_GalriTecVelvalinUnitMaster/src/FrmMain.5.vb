@@ -253,15 +253,15 @@ Partial Public Class FrmMain
 
             End If
             If tmpStatusBool Then
-                If lblBarcodeStatus.Text <> "OPERATIONAL" Then
+                If Not lblBarcodeStatus.Text.EndsWith("OPERATIONAL") Then
                     ActivityLogger.Log("Barcode Scanner Connection Detected.")
                 End If
             Else
-                If lblBarcodeStatus.Text <> "DISCONNECTED" Then
+                If Not lblBarcodeStatus.Text.EndsWith("DISCONNECTED") Then
                     ActivityLogger.Log("Barcode Scanner Connection Lost.")
                 End If
             End If
-            Dim tmpStatusText As String = String.Format("BARCODE SCANNER\n{0}", If(tmpStatusBool, "OPERATIONAL", "DISCONNECTED"))
+            Dim tmpStatusText As String = String.Format("BARCODE SCANNER" & vbCrLf & "{0}", If(tmpStatusBool, "OPERATIONAL", "DISCONNECTED"))
             lblBarcodeStatus.Text = tmpStatusText
             lblBarcodeStatus.ForeColor = If(tmpStatusBool, Color.Black, Color.White)
             lblBarcodeStatus.BackColor = If(tmpStatusBool, Color.LimeGreen, Color.Red)

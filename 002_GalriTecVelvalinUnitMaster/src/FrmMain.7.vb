@@ -323,9 +323,9 @@ Partial Public Class FrmMain
                                 If aEv.Elements.Count > 0 Then aEv.Elements(0).Text = LabelQueued.LabelNum
 
                                 If mMachineCenter.OutputQuantityUnit = "FT" Then
-                                    IdentifierVal = LabelQueued.LF & " LF"
-                                ElseIf mMachineCenter.OutputQuantityUnit = "LF" Then
                                     IdentifierVal = LabelQueued.LF & " FT"
+                                ElseIf mMachineCenter.OutputQuantityUnit = "LF" Then
+                                    IdentifierVal = LabelQueued.LF & " LF"
                                 ElseIf mMachineCenter.OutputQuantityUnit = "BF" Then
                                     IdentifierVal = LabelQueued.BF & " BF"
                                 End If
@@ -366,9 +366,9 @@ Partial Public Class FrmMain
                             Next
 
                             If mMachineCenter.OutputQuantityUnit = "FT" Then
-                                IdentifierVal = LabelQueued.LF & " LF"
-                            ElseIf mMachineCenter.OutputQuantityUnit = "LF" Then
                                 IdentifierVal = LabelQueued.LF & " FT"
+                            ElseIf mMachineCenter.OutputQuantityUnit = "LF" Then
+                                IdentifierVal = LabelQueued.LF & " LF"
                             ElseIf mMachineCenter.OutputQuantityUnit = "BF" Then
                                 IdentifierVal = LabelQueued.BF & " BF"
                             End If
@@ -438,7 +438,7 @@ Partial Public Class FrmMain
 
                 Else
 
-                    BigMessageBox.Show("Could not find labelnum " & CurrentLabelNum.ToString & vbNewLine & r.ErrMsg, "Error", MessageBoxButtons.OK, MessageBoxIcon.None)
+                    BigMessageBox.Show("Could not find labelnum " & FilterIdentifier & vbNewLine & r.ErrMsg, "Error", MessageBoxButtons.OK, MessageBoxIcon.None)
 
                 End If
 

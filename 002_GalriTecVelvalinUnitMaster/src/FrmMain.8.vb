@@ -225,8 +225,8 @@ Partial Public Class FrmMain
             _coreClient.ProductionRunMaster_Update(_productionRun, resp)
 
             ' A run on "Partner" is paired with the "Eventory" run on the same MachineID, and the
-            ' reverse. Closing one also closes the other.
-            If _productionRun.MachineCenter = "Partner" Then
+            ' reverse. Closing one also closes the other, once its own update has succeeded.
+            If _productionRun.MachineCenter = "Partner" AndAlso Not resp.IsError Then
                 _coreClient.ProductionRunMaster_GetByMachineCenterAndMachineID("Eventory", App.Configuration.MachineID, LPNResp)
 
                 If LPNResp.IsError = False AndAlso LPNResp.ProductionRunList IsNot Nothing Then
@@ -255,7 +255,7 @@ Partial Public Class FrmMain
                     End If
                 End If
 
-            ElseIf _productionRun.MachineCenter = "Eventory" Then
+            ElseIf _productionRun.MachineCenter = "Eventory" AndAlso Not resp.IsError Then
                 _coreClient.ProductionRunMaster_GetByMachineCenterAndMachineID("Partner", App.Configuration.MachineID, LPNResp)
 
                 If LPNResp.IsError = False AndAlso LPNResp.ProductionRunList IsNot Nothing Then

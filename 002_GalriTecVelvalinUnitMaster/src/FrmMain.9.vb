@@ -98,11 +98,10 @@ Partial Public Class FrmMain
     Public Function IsFiveOrSixDigitNumber(input As String) As Boolean
         Try
 
-            ' IsNumeric accepts more than plain digits, so "-1234" and "12.34" both pass. CLng
-            ' then rounds the decimal form. A Nothing input throws, and the function returns False
-            ' after logging.
+            ' Only plain digits pass, so "-1234" and "12.34" do not. A Nothing input throws, and
+            ' the function returns False after logging.
             If input.Length = 5 OrElse input.Length = 6 Then
-                If IsNumeric(input) Then
+                If input.All(AddressOf Char.IsDigit) Then
                     Return True
                 End If
             End If

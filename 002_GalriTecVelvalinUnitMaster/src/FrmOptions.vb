@@ -65,9 +65,9 @@ Public Class FrmOptions
             End If
 
             ' LabelLength is stored in printer dots at 203 dpi, so 1218 dots shows as 6.00 inches.
-            ' A result above the control's 5000 maximum throws here, and the Catch then skips the
-            ' machine-center steps below.
-            nudLabelLength.Value = App.Configuration.LabelLength / 203 'Convert to inches 203 dpi printers.
+            ' A result above the control's 5000 maximum shows as that maximum, so the machine-center
+            ' steps below still run.
+            nudLabelLength.Value = Math.Min(CDec(App.Configuration.LabelLength / 203), nudLabelLength.Maximum) 'Convert to inches 203 dpi printers.
 
             ' An empty setting yields one empty element, which matches no item, so nothing gets
             ' checked. Names are compared exactly, including case.
@@ -287,17 +287,18 @@ Public Class FrmOptions
     Private Sub PingPrinter(ipAddress As String)
         Try
 
-            Dim pingSender As New Ping
-            Dim pingResult As PingReply
-            ' Send blocks the UI thread for up to the 5000 ms timeout. Blank or unresolvable input
-            ' throws and is reported by the Catch.
-            pingResult = pingSender.Send(ipAddress.Trim(), 5000)
-            If pingResult.Status = IPStatus.Success Then
-                BigMessageBox.Show("Printer is Online and Accessible", "Ping Printer",
-                                      MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
-            Else
-                BigMessageBox.Show("Printer IP Failed to respond to ping: " & pingResult.ToString(), "Ping Printer", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
-            End If
+            Using pingSender As New Ping
+                Dim pingResult As PingReply
+                ' Send blocks the UI thread for up to the 5000 ms timeout. Blank or unresolvable input
+                ' throws and is reported by the Catch.
+                pingResult = pingSender.Send(ipAddress.Trim(), 5000)
+                If pingResult.Status = IPStatus.Success Then
+                    BigMessageBox.Show("Printer is Online and Accessible", "Ping Printer",
+                                          MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                Else
+                    BigMessageBox.Show("Printer IP Failed to respond to ping: " & pingResult.ToString(), "Ping Printer", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                End If
+            End Using
         Catch ex As Exception
             BigMessageBox.Show(ex.Message, "Error Occurred", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
         End Try

@@ -194,10 +194,10 @@ Public Class FrmOutboundCreate
             Double.TryParse(xFrm.mWidth, mWidthValue)
 
             If mMachineCenter.MachineCenter = "Flooring / Lateral Crosscut" Then
-                ' LF is BF times 12 divided by width over thickness, rounded down. Example: 100
-                ' BF, width 4, thickness 2 gives 100*12/2 = 600 LF. In this branch the BF text is
+                ' LF is BF times 12 divided by width times thickness, rounded down. Example: 100
+                ' BF, width 4, thickness 2 gives 100*12/8 = 150 LF. In this branch the BF text is
                 ' passed on as the BF value unchanged.
-                mLFValue = Math.Floor(CDbl(xFrm.mBF) * 12 / (mWidthValue / mThicknessValue))
+                mLFValue = Math.Floor(CDbl(xFrm.mBF) * 12 / (mWidthValue * mThicknessValue))
                 inputLF = xFrm.mBF
             ElseIf mMachineCenter.MachineCenter = "Cut-Off Saw" Or
                 mMachineCenter.MachineCenter = "Double End Trimmer" Or
@@ -403,7 +403,7 @@ Public Class FrmOutboundCreate
 
             End If
 
-            If mMachineCenter.MachineCenter = "Rough Mill I" Then
+            If mMachineCenter.MachineCenter = "Rough Mill i" Then
                 mVelvalinLabel.ItemCode = mVelvalinLabel.ItemCode & "_RI"
             End If
             ' The Contains check keeps "_EP" from being appended a second time.

@@ -36,14 +36,15 @@ Public Class ZebraComm
     Private fConn As ByteStreamIO
     Private fTextBuf As Text.StringBuilder = Nothing
     Private fCommandBuf As Text.StringBuilder = Nothing
-    Private fReplyQueue As Queue(Of String)
+    Private fReplyQueue As Collections.Queue
     Private fRFID_LastResponse As String = Nothing
     Private fValidCommPort As Boolean = False
     Private fRFID_RxHistory As New RxHistoryLogger
     Private fGettingJSON As Boolean = False
 
     Public Sub New()
-        fReplyQueue = New Queue(Of String)(20)
+        ' Synchronized: replies are queued on the connection's receive thread and taken on the caller's.
+        fReplyQueue = Collections.Queue.Synchronized(New Collections.Queue(20))
     End Sub
 
     ''' <summary>
@@ -254,7 +255,7 @@ Public Class ZebraComm
                 End If
             End If
         Catch ex As Exception
-
+            AppLogger.LogMsg(LogLevel.ERROR, "GetSerialNbr: {0}", ex.Message)
         End Try
     End Function
 
@@ -267,7 +268,7 @@ Public Class ZebraComm
             ' Accepts colon- or dash-separated groups of one or two hex digits, as in
             ' 00:07:4D:12:AB:CD or 0-7-4d-12-ab-cd.
             Dim pattern As String = "([A-Fa-f0-9]{1,2}:){5}[A-Fa-f0-9]{1,2}|([A-Fa-f0-9]{1,2}-){5}[A-Fa-f0-9]{1,2}"
-            Dim mc As Match = Regex.Match(MAC, pattern)
+            Dim mc As Match = Regex.Match(If(MAC, ""), pattern)
             If mc.Success Then
                 MAC = mc.Value
                 MAC = MAC.Replace(ChrW(6), "")
@@ -287,9 +288,9 @@ Public Class ZebraComm
         If (SendData("device.id")) Then
             Reply = GetReply(1000)
         End If
-        If Reply IsNot Nothing Then
+        If Reply IsNot Nothing AndAlso Reply.Split(","c).Length > 2 Then
             ' The third comma-separated field of the reply is the pause flag; 1 means paused, and
-            ' any other value or an unparsable one means not paused.
+            ' any other value, an unparsable one or a missing one means not paused.
             Integer.TryParse(Reply.Split(","c)(2), IsPaused)
         End If
         If IsPaused = 1 Then
@@ -364,11 +365,12 @@ Public Class ZebraComm
                         ProcessCommandLine(fRFID_LastResponse)
                     End If
 
-                ' While a JSON request is pending, a '{' as the first byte of a received chunk
-                ' starts a new frame, pushing any unfinished frame to the queue as its own reply.
+                ' While a JSON request is pending, a '{' as the first byte of a received chunk, or
+                ' outside a frame, starts a new frame, pushing any unfinished frame to the queue as
+                ' its own reply. Otherwise a brace outside a frame is dropped.
                 Case &H7B
                     If fGettingJSON Then
-                        If i = 0 Then
+                        If i = 0 OrElse fTextBuf Is Nothing Then
 
                             If Not fTextBuf Is Nothing Then ProcessTextLine(fTextBuf.ToString) ' Push any unflushed bytes
                             fTextBuf = New Text.StringBuilder
@@ -376,17 +378,17 @@ Public Class ZebraComm
                         End If
                         fTextBuf.Append(Chr(rxBuf(i)))
                     Else
-                        fTextBuf.Append(Chr(rxBuf(i)))
+                        fTextBuf?.Append(Chr(rxBuf(i)))
                     End If
 
                 Case &H7D
                     ' While a JSON request is pending, a '}' closes the frame and queues it.
-                    If fGettingJSON Then
+                    If fGettingJSON AndAlso fTextBuf IsNot Nothing Then
                         fTextBuf.Append(Chr(rxBuf(i)))
                         ProcessTextLine(fTextBuf.ToString)
                         fTextBuf = Nothing
                     Else
-                        fTextBuf.Append(Chr(rxBuf(i)))
+                        fTextBuf?.Append(Chr(rxBuf(i)))
                     End If
 
                 Case 32 To 126          ' Printable Ascii
@@ -416,7 +418,7 @@ Public Class ZebraComm
             fRFID_RxHistory.WriteToFile()
             Exit Sub
         End If
-        If s.Substring(0, 6) = "RFID: BID " Then
+        If s.StartsWith("RFID: BID ") Then
             If s.Length < 22 Then
                 AppLogger.LogMsg(LogLevel.WARNING, "RFID: incomplete response {0}", s.ToString)
                 Return
