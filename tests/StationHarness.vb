@@ -128,13 +128,26 @@ Public Class Station
         Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(Descendants(x)))
     End Function
 
+    ''' <summary>
+    ''' Closes the open forms other than the main form, newest first; runs on the UI thread.
+    ''' </summary>
+    Private Sub CloseDialogs()
+        For Each dialog In Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot Form).Reverse().ToList()
+            dialog.Close()
+        Next
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
-            ' Dialogs that a failed test left open are closed first, newest first, so the form can close.
-            For Each dialog In [Get](Function() Application.OpenForms.Cast(Of Form)().Where(Function(f) f IsNot Form).Reverse().ToList())
-                Act(Sub() dialog.Close())
-            Next
+            ' Dialogs that a failed test left open are closed first, so the form can close; so is a
+            ' box the form shows while closing (a save Core refuses), so that this UI thread has
+            ' ended before the next test starts one: Mono's X11 driver is not safe with two.
+            Act(AddressOf CloseDialogs)
             Post(Sub() Form.Close())
+            For i = 1 To 30
+                If Ui.Join(1000) Then Exit For
+                Post(AddressOf CloseDialogs)
+            Next
         Catch ex As InvalidOperationException
             ' The form has closed already.
         End Try
