@@ -61,7 +61,7 @@ Public Class CoreClientControl
     Private _ReconnectEvent As ManualResetEvent
     Private _ObsThreadEvent As ManualResetEvent
     Private _StationStatusEvent As ManualResetEvent
-    Private _clRbp As TagObservationStorage.TagObservationStore
+    Private _ObservationStore As TagObservationStorage.TagObservationStore
     Private _ObservationQueue As BlockingQueue(Of Observation)
     Private _EventLogQueue As BlockingQueue(Of Observation)
     Private _APP_DATA_PATH As String
@@ -163,7 +163,7 @@ Public Class CoreClientControl
                 IO.Directory.CreateDirectory(_APP_DATA_PATH)
             End If
 
-            _clRbp = New TagObservationStorage.TagObservationStore(_APP_DATA_PATH)
+            _ObservationStore = New TagObservationStorage.TagObservationStore(_APP_DATA_PATH)
 
             AppLogger.LogMsg(LogLevel.INFO,
                              MessageTable.StringTable.GetString(976))
@@ -302,7 +302,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.TicketLog_Insert(_AuthToken, pTicketLog)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.TicketLog_Insert(_AuthToken, pTicketLog)
                     End If
                 End If
@@ -336,7 +336,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.TicketLog_GetHighestLabelNum(_AuthToken, Direction)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.TicketLog_GetHighestLabelNum(_AuthToken, Direction)
                     End If
                 End If
@@ -365,7 +365,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.TicketLog_GetByLabelNum(_AuthToken, LabelNum)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.TicketLog_GetByLabelNum(_AuthToken, LabelNum)
                     End If
                 End If
@@ -394,7 +394,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.FGItemCode_GetAll(_AuthToken)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.FGItemCode_GetAll(_AuthToken)
                     End If
                 End If
@@ -424,7 +424,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.UnitMaster_Insert(_AuthToken, pUnitMaster)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.UnitMaster_Insert(_AuthToken, pUnitMaster)
                     End If
                 End If
@@ -450,7 +450,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.UnitMaster_Update(_AuthToken, pUnitMaster)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.UnitMaster_Update(_AuthToken, pUnitMaster)
                     End If
                 End If
@@ -479,7 +479,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.UnitMaster_GetByInboundUnit(_AuthToken, InboundUnit)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.UnitMaster_GetByInboundUnit(_AuthToken, InboundUnit)
                     End If
                 End If
@@ -505,7 +505,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.UnitMaster_GetByInboundAndOutboundUnit(_AuthToken, InboundUnit, OutboundUnit)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.UnitMaster_GetByInboundAndOutboundUnit(_AuthToken, InboundUnit, OutboundUnit)
                     End If
                 End If
@@ -534,7 +534,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.UnitMaster_GetByDateRange(_AuthToken, StartDate, EndDate)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.UnitMaster_GetByDateRange(_AuthToken, StartDate, EndDate)
                     End If
                 End If
@@ -560,7 +560,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.MachineCenterInfo_GetByMachineCenter(_AuthToken, MachineCenter)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.MachineCenterInfo_GetByMachineCenter(_AuthToken, MachineCenter)
                     End If
                 End If
@@ -586,7 +586,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.MachineCenterInfo_GetAll(_AuthToken)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.MachineCenterInfo_GetAll(_AuthToken)
                     End If
                 End If
@@ -615,7 +615,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.ProductionRunMaster_Insert(_AuthToken, pProductionRunMaster)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.ProductionRunMaster_Insert(_AuthToken, pProductionRunMaster)
                     End If
                 End If
@@ -641,7 +641,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.ProductionRunMaster_Update(_AuthToken, pProductionRunMaster)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.ProductionRunMaster_Update(_AuthToken, pProductionRunMaster)
                     End If
                 End If
@@ -667,7 +667,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.ProductionRunMaster_GetByMachineCenterAndMachineID(_AuthToken, MachineCenter, MachineID)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.ProductionRunMaster_GetByMachineCenterAndMachineID(_AuthToken, MachineCenter, MachineID)
                     End If
                 End If
@@ -696,7 +696,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.TableMaster_Insert(_AuthToken, TblMstr)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.TableMaster_Insert(_AuthToken, TblMstr)
                     End If
                 End If
@@ -722,7 +722,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.TableMaster_Update(_AuthToken, TblMstr)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.TableMaster_Update(_AuthToken, TblMstr)
                     End If
                 End If
@@ -748,7 +748,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.TableMaster_GetByRecordId(_AuthToken, RecordId)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.TableMaster_GetByRecordId(_AuthToken, RecordId)
                     End If
                 End If
@@ -774,7 +774,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.TableMaster_GetByTableName(_AuthToken, TableName)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.TableMaster_GetByTableName(_AuthToken, TableName)
                     End If
                 End If
@@ -800,7 +800,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
                 reply = client.TableMaster_GetAll(_AuthToken)
                 If reply.ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         reply = client.TableMaster_GetAll(_AuthToken)
                     End If
                 End If
@@ -845,7 +845,7 @@ Public Class CoreClientControl
         _LastObsFlushTime = DateTime.Now.Subtract(New TimeSpan(0, 0, 10))
 
         ' Readies the disk store before the loop checks whether it is empty.
-        _clRbp.Initialize()
+        _ObservationStore.Initialize()
 
         Dim idx As Integer = 0
 
@@ -900,7 +900,6 @@ Public Class CoreClientControl
 
                         AppLogger.LogMsg(LogLevel.INFO, MessageTable.StringTable.GetString(2198))
 
-                        _Client = Nothing
                         ' Built from _EndPoint as it stands now, which picks up a new endpoint
                         ' name passed to Restart.
                         _Client = New CoreClient(_ClientContext, _EndPoint)
@@ -948,7 +947,7 @@ Public Class CoreClientControl
                                 SyncLock _Client
                                     ' The Boolean result is ignored; the outcome is read from
                                     ' _AuthRsp just below.
-                                    re_authenticate()
+                                    ReAuthenticate()
                                 End SyncLock
 
                             Else
@@ -972,7 +971,7 @@ Public Class CoreClientControl
 
                                 AppLogger.LogMsg(LogLevel.INFO, MessageTable.StringTable.GetString(3126), _AuthRsp.ErrMsg)
                                 ' Raised on every evaluated attempt, so listeners may see the
-                                ' same response both here and from re_authenticate.
+                                ' same response both here and from ReAuthenticate.
                                 RaiseEvent AuthenticationChanged(Me, _AuthRsp)
 
                                 If _AuthRsp.IsError Then
@@ -1054,7 +1053,7 @@ Public Class CoreClientControl
 
                         'Queue up what we can so we don't miss an 
                         'observation
-                        If Not _clRbp.IsEmpty() Then
+                        If Not _ObservationStore.IsEmpty() Then
                             ProcessObsData(25) 'Arbitrary but should be enough
 
                             ' The loop below starts with idx at 0 and tests idx <= 25, so it
@@ -1065,22 +1064,22 @@ Public Class CoreClientControl
 
                             'Now that we've dumped what we have in the RAM queue to disk
                             'Lets work on what is already on disk
-                            Do While Not _clRbp.IsEmpty() AndAlso idx <= 25
+                            Do While Not _ObservationStore.IsEmpty() AndAlso idx <= 25
 
                                 idx += 1
 
-                                If _clRbp.TryGetObservation(obsIndex, obs) Then
+                                If _ObservationStore.TryGetObservation(obsIndex, obs) Then
                                     If rsp IsNot Nothing AndAlso Not rsp.IsError Then
-                                        _clRbp.RemoveObservation(obsIndex)
+                                        _ObservationStore.RemoveObservation(obsIndex)
                                     End If
                                 End If
 
                             Loop
                         End If
 
-                        'Put this up here so that the RBP files will be 
+                        'Put this up here so that the stored observations will be
                         'dequeued first
-                        If _clRbp.IsEmpty() Then
+                        If _ObservationStore.IsEmpty() Then
 
                             'Dequeue at most 25 of them (so avoid locking out other requests)
                             idx = 0
@@ -1150,7 +1149,7 @@ Public Class CoreClientControl
 
 
             Writes += 1
-            _clRbp.AddObservation(_ObservationQueue.Dequeue)
+            _ObservationStore.AddObservation(_ObservationQueue.Dequeue)
 
         Loop
 
@@ -1223,7 +1222,7 @@ Public Class CoreClientControl
     ''' there. Any exception, including having no client yet, records NoResponse, asks
     ''' ThreadMain to rebuild the connection, and returns False.
     ''' </summary>
-    Private Function re_authenticate() As Boolean
+    Private Function ReAuthenticate() As Boolean
 
         Dim bRet As Boolean = False
 
@@ -1279,7 +1278,7 @@ Public Class CoreClientControl
             If IsAuthenticated() Then
 
                 If _Client.SetStationStatus(_AuthToken, _StationStatus).ErrCode = ErrorCode.NotAuthorized Then
-                    If re_authenticate() Then
+                    If ReAuthenticate() Then
                         _Client.SetStationStatus(_AuthToken, _StationStatus)
                     End If
                 End If

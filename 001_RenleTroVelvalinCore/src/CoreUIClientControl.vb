@@ -16,9 +16,9 @@ Public Class CoreUIClientControl : Inherits ThreadManager
   Private oUnsubscribeEvent As ManualResetEvent
   Private oInstanceContext As InstanceContext
   Private oUri As Uri
-  Private KrakenClient As CoreUIClient
+  Private oClient As CoreUIClient
   Private sEndPointName As String
-  Private msSolarHeartbeat As String
+  Private msHeartbeat As String
   Private oStationMaster As StationMaster
   Private nLastErrCode As ErrorCode = ErrorCode.Success
   Private sLastErrMsg As String = ""
@@ -34,7 +34,7 @@ Public Class CoreUIClientControl : Inherits ThreadManager
   ReadOnly Property IsConnected() As Boolean
     Get
       ' Only an open channel counts; a faulted, closed or released client reads as disconnected.
-      Return (KrakenClient IsNot Nothing AndAlso KrakenClient.State = CommunicationState.Opened)
+      Return (oClient IsNot Nothing AndAlso oClient.State = CommunicationState.Opened)
     End Get
   End Property
   Public Sub New(EndPointName As String)
@@ -42,7 +42,7 @@ Public Class CoreUIClientControl : Inherits ThreadManager
     oSubscribeEvent = New ManualResetEvent(False)
     oUnsubscribeEvent = New ManualResetEvent(False)
     oInstanceContext = New InstanceContext(New CoreUICallbackHandler)
-    KrakenClient = New CoreUIClient(oInstanceContext, sEndPointName)
+    oClient = New CoreUIClient(oInstanceContext, sEndPointName)
   End Sub
   Protected Sub Connect()
   End Sub
@@ -53,7 +53,7 @@ Public Class CoreUIClientControl : Inherits ThreadManager
   Public Function GetAllStations() As List(Of StationInfo)
     Try
       If IsConnected Then
-        Return KrakenClient.GetAllStations
+        Return oClient.GetAllStations
       End If
     Catch ex As Exception
 
@@ -66,7 +66,7 @@ Public Class CoreUIClientControl : Inherits ThreadManager
   Public Function UpdateStationList() As Boolean
     Try
       If IsConnected Then
-        Return KrakenClient.UpdateStationList()
+        Return oClient.UpdateStationList()
       End If
     Catch ex As Exception
 
@@ -80,7 +80,7 @@ Public Class CoreUIClientControl : Inherits ThreadManager
   Public Function GetServiceStatuses() As List(Of ServiceStatus)
     Try
       If IsConnected Then
-        Return KrakenClient.GetServiceStatuses
+        Return oClient.GetServiceStatuses
       End If
     Catch ex As Exception
 
@@ -114,7 +114,7 @@ Public Class CoreUIClientControl : Inherits ThreadManager
           ' Must follow Disconnect, which sets the event again.
           oRestartEvent.Reset()
           RaiseEvent ConnectionStatusChanged(Me, False)
-          KrakenClient = New CoreUIClient(oInstanceContext, sEndPointName)
+          oClient = New CoreUIClient(oInstanceContext, sEndPointName)
           oWatch = Stopwatch.StartNew
         End If
         If Not IsConnected Then
@@ -137,15 +137,14 @@ Public Class CoreUIClientControl : Inherits ThreadManager
           nSleepTime = INTERVAL_CONNECTED
         End If
         Dim iResult = WaitHandle.WaitAny(hWaitEvents, nSleepTime, False)
-        ' 258 equals WaitHandle.WaitTimeout.
-        If iResult = 258 Then 'Time Wait expired
+        If iResult = WaitHandle.WaitTimeout Then 'Time Wait expired
           If IsConnected Then
             ' Keep-alive call. A failure aborts the client, since Mono leaves a dead channel Opened,
             ' so a later pass subscribes again; the exception is logged below.
             Try
-              KrakenClient.GetVersion()
+              oClient.GetVersion()
             Catch keepAliveEx As Exception
-              KrakenClient.Abort()
+              oClient.Abort()
               Throw
             End Try
           End If
@@ -158,7 +157,7 @@ Public Class CoreUIClientControl : Inherits ThreadManager
   End Sub
   Private Function Subscribe() As Boolean
     Try
-      KrakenClient.Subscribe()
+      oClient.Subscribe()
       Return True
     Catch unsubyex As Exception
       Disconnect()
@@ -171,20 +170,20 @@ Public Class CoreUIClientControl : Inherits ThreadManager
   ''' </summary>
   Private Sub Disconnect()
     Try
-      If KrakenClient Is Nothing Then
+      If oClient Is Nothing Then
 
-      ElseIf KrakenClient.State <> CommunicationState.Faulted Then
+      ElseIf oClient.State <> CommunicationState.Faulted Then
         If IsConnected Then
-          KrakenClient.Unsubscribe()
+          oClient.Unsubscribe()
         End If
-        KrakenClient.Close()
+        oClient.Close()
       Else
-        KrakenClient.Abort()
+        oClient.Abort()
       End If
     Catch ex As Exception
-      KrakenClient.Abort()
+      oClient.Abort()
     Finally
-      KrakenClient = Nothing
+      oClient = Nothing
     End Try
     ' Wakes the wait in ThreadMain at once so the next pass rebuilds the client.
     oRestartEvent.Set()

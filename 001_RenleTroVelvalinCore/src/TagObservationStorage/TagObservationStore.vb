@@ -351,7 +351,7 @@ Friend Class TagObservationStore
     End Class
 
     Private uiLocalDatabaseFile As String
-    Private uiLocalDatabaseCompact As String
+    Private uiLocalDatabaseVersionFile As String
     Private uiLocalDatabaseFileFull As String
 
     ''' <summary>
@@ -363,7 +363,7 @@ Friend Class TagObservationStore
     ''' <summary>
     ''' Starts unsignalled. Only the Cardinality setter sets or resets it.
     ''' </summary>
-    Private wait_one As ManualResetEvent = New ManualResetEvent(False)
+    Private moOpenSignal As ManualResetEvent = New ManualResetEvent(False)
 
     ''' <summary>
     ''' Cached row count behind Cardinality. It is not re-read from the file on every access.
@@ -382,7 +382,7 @@ Friend Class TagObservationStore
         uiLocalDatabaseFile = IO.Path.Combine(storeFolderPath, COMPACTDB)
         ' The version file is the database file name plus "comp", e.g.
         ' "TagObservationStore.sdfcomp" in the same folder.
-        uiLocalDatabaseCompact = IO.Path.Combine(storeFolderPath, COMPACTDB + "comp")
+        uiLocalDatabaseVersionFile = IO.Path.Combine(storeFolderPath, COMPACTDB + "comp")
 
         ' For folder "C:\Store" this gives "Data Source=C:\Store\TagObservationStore.sdf".
         uiLocalDatabaseFileFull = "Data Source=" + uiLocalDatabaseFile + ""
@@ -414,7 +414,7 @@ Friend Class TagObservationStore
         Get
             ' Manual-reset handle. It stays signalled while the count is above zero, so waiters
             ' wake as long as observations remain.
-            Return wait_one
+            Return moOpenSignal
         End Get
     End Property
 
@@ -429,7 +429,7 @@ Friend Class TagObservationStore
         If (Not moDbMgr.DatabaseExists(uiLocalDatabaseFile)) Then
             ' Build a fresh and empty database
             moDbMgr.TryCreateDatabase(uiLocalDatabaseFile, uiLocalDatabaseFileFull)
-            setDBVersionInfo(DBVERSION)
+            SetDBVersionInfo(DBVERSION)
         End If
 
         ' Opened after creation because TryCreateDatabase closes its own connection.
@@ -454,13 +454,11 @@ Friend Class TagObservationStore
 
     End Sub
 
-#Disable Warning IDE1006 ' Naming Styles
     ''' <summary>
     ''' Overwrites any existing version file rather than appending.
     ''' </summary>
-    Private Sub setDBVersionInfo(ByVal vInfo As String)
-#Enable Warning IDE1006 ' Naming Styles
-        Using ufStream As StreamWriter = New StreamWriter(uiLocalDatabaseCompact, False, Encoding.UTF8)
+    Private Sub SetDBVersionInfo(ByVal vInfo As String)
+        Using ufStream As StreamWriter = New StreamWriter(uiLocalDatabaseVersionFile, False, Encoding.UTF8)
             ufStream.WriteLine(vInfo)
         End Using
 
@@ -473,8 +471,8 @@ Friend Class TagObservationStore
     ''' <remarks>Not yet implemented.</remarks>
     Private Sub LoadDBVersionInfo()
 
-        If (IO.File.Exists(uiLocalDatabaseCompact)) Then
-            Using ufStream As StreamReader = New StreamReader(uiLocalDatabaseCompact)
+        If (IO.File.Exists(uiLocalDatabaseVersionFile)) Then
+            Using ufStream As StreamReader = New StreamReader(uiLocalDatabaseVersionFile)
                 Dim VersionInfo As String = ufStream.ReadLine()
 
             End Using
@@ -572,10 +570,10 @@ Friend Class TagObservationStore
             ' it, and adding one row sets it again.
             iObsCt = CardInEffect
             If iObsCt > 0 Then
-                wait_one.Set()
+                moOpenSignal.Set()
                 Return
             End If
-            wait_one.Reset()
+            moOpenSignal.Reset()
         End Set
     End Property
 
