@@ -196,7 +196,3 @@ Public Class CoreCallbackHandler
 End Class
 
 #End Region
-
-#Region " Request Response Containers "
-
-#End Region
