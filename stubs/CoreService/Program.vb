@@ -1,9 +1,9 @@
-' Stand-in for the Velvalin Core server, the WCF service behind part 001's CoreClient (station
+' Stand-in for the Velvalin Core server, the WCF service behind the Core library's CoreClient (station
 ' contract ICoreService) and CoreUIClient (management contract ICoreUIService). It hosts both over
 ' net.tcp with security None: net.tcp://127.0.0.1:PORT/Core and net.tcp://127.0.0.1:PORT/CoreUI.
 ' Stations, machine centers, FG item codes, units, tickets, production runs and table-master rows
 ' live in memory, seeded from a plain text file (seed.txt beside the program, one record per line:
-' a kind, then Member=Value pairs of that 001 class). Every answer comes from what it holds (see
+' a kind, then Member=Value pairs of that Core class). Every answer comes from what it holds (see
 ' Service.vb); subscribed management clients are called back on station changes and service state.
 ' Usage: mono CoreService.exe [--port N] [--seed FILE] [--stdin]   (defaults 8731, seed.txt)
 ' It prints "CoreService listening on 127.0.0.1:PORT" once both endpoints are open, then a line per

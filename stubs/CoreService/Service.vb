@@ -45,7 +45,7 @@ Public Class Service
 
     ''' <summary>
     ''' Each line: a kind (station, center, fgitem, unit, ticket, table), then Member=Value pairs
-    ''' naming fields or properties of that 001 class, all separated by "|". Blank lines and lines
+    ''' naming fields or properties of that Core class, all separated by "|". Blank lines and lines
     ''' starting with # are skipped.
     ''' </summary>
     Public Sub Load(lines As String())
