@@ -43,11 +43,7 @@ Public Class BarcodeEngine
     Public ReadOnly Property ScanToConnectImage As Image
         Get
             ' Nothing until an image event has arrived.
-            If (pairingImage Is Nothing) Then
-                Return Nothing
-            Else
-                Return pairingImage
-            End If
+            Return pairingImage
         End Get
     End Property
 
@@ -72,8 +68,7 @@ Public Class BarcodeEngine
             Throw New Exception("oCoreScanner is null")
         End If
 
-        Dim IsConnected As Boolean = False
-        IsConnected = PerformOpen()
+        Dim IsConnected As Boolean = PerformOpen()
 
 
         If IsConnected Then
@@ -99,7 +94,7 @@ Public Class BarcodeEngine
         Try
             Dim c As CMDDeviceSwitchHostMode
             c = New CMDDeviceSwitchHostMode(ScannerID, ScannerMode, Silent, Permanent)
-            coreScanner.ExecCommand(6200, c.GetXml, OutXML, lastErrorCode)
+            coreScanner.ExecCommand(Command.DEVICE_SWITCH_HOST_MODE, c.GetXml, OutXML, lastErrorCode)
         Catch ex As Exception
             ' Setting a nonzero code makes an exception report failure like a server error
             ' would. OutXML and lastErrorCode are shared by every command, so each call
@@ -114,7 +109,7 @@ Public Class BarcodeEngine
         Try
             Dim c As CMDGetPairingBarcode
             c = New CMDGetPairingBarcode(Prot, dOption, Size)
-            coreScanner.ExecCommand(1005, c.GetXml, OutXML, lastErrorCode)
+            coreScanner.ExecCommand(Command.GET_PAIRING_BARCODE, c.GetXml, OutXML, lastErrorCode)
         Catch ex As Exception
             lastErrorCode = 1
             AppLogger.LogMsg(LogLevel.Error, "An error occurred while attempting to update scan-to-connect image.", ex)
@@ -125,20 +120,20 @@ Public Class BarcodeEngine
     End Function
 
     Public Function DeviceClaim(ScannerId As Integer) As Boolean
-        Return ExecuteScannerCommand(1500, ScannerId)
+        Return ExecuteScannerCommand(Command.CLAIM_DEVICE, ScannerId)
     End Function
 
     Public Function DeviceRelease(ScannerId As Integer) As Boolean
-        Return ExecuteScannerCommand(1501, ScannerId)
+        Return ExecuteScannerCommand(Command.RELEASE_DEVICE, ScannerId)
     End Function
 
 
     Public Function AIMOff(ScannerId As Integer) As Boolean
-        Return ExecuteScannerCommand(2002, ScannerId)
+        Return ExecuteScannerCommand(Command.AIM_OFF, ScannerId)
     End Function
 
     Public Function AIMOn(ScannerId As Integer) As Boolean
-        Return ExecuteScannerCommand(2003, ScannerId)
+        Return ExecuteScannerCommand(Command.AIM_ON, ScannerId)
     End Function
 
     ''' <summary>
@@ -147,34 +142,34 @@ Public Class BarcodeEngine
     ''' <param name="ScannerId">Scanner to set release for</param>
     ''' <returns>Boolean</returns>
     Public Function TriggerRelease(ScannerId As Integer) As Boolean
-        Return ExecuteScannerCommand(2012, ScannerId)
+        Return ExecuteScannerCommand(Command.DEVICE_RELEASE_TRIGGER, ScannerId)
     End Function
 
     Public Function TriggerPull(ScannerId As Integer) As Boolean
-        Return ExecuteScannerCommand(2011, ScannerId)
+        Return ExecuteScannerCommand(Command.DEVICE_PULL_TRIGGER, ScannerId)
     End Function
 
     Public Function ScanDisable(ScannerID As Integer) As Boolean
-        Return ExecuteScannerCommand(2013, ScannerID)
+        Return ExecuteScannerCommand(Command.SCAN_DISABLE, ScannerID)
     End Function
 
     Public Function ScanEnable(ScannerID As Integer) As Boolean
-        Return ExecuteScannerCommand(2014, ScannerID)
+        Return ExecuteScannerCommand(Command.SCAN_ENABLE, ScannerID)
     End Function
 
     Public Function SetParameterDefaults(ScannerId As Integer) As Boolean
-        Return ExecuteScannerCommand(2015, ScannerId)
+        Return ExecuteScannerCommand(Command.SET_PARAMETERS_DEFAULTS, ScannerId)
     End Function
 
     Public Function RebootScanner(ScannerId As Integer) As Boolean
-        Return ExecuteScannerCommand(2019, ScannerId)
+        Return ExecuteScannerCommand(Command.REBOOT_SCANNER, ScannerId)
     End Function
 
     Public Function SetAction(ScannerId As Integer, Action As ActionCommand) As Boolean
         Try
             Dim c As CMDSetAction
             c = New CMDSetAction(ScannerId, Action)
-            coreScanner.ExecCommand(6000, c.GetXml, OutXML, lastErrorCode)
+            coreScanner.ExecCommand(Command.SET_ACTION, c.GetXml, OutXML, lastErrorCode)
         Catch ex As Exception
             lastErrorCode = 1
             AppLogger.LogMsg(LogLevel.Error, "An error occurred while performing a SET_ACTION command.", ex)
@@ -193,12 +188,11 @@ Public Class BarcodeEngine
     ''' <returns>Boolean</returns>
     Public Function GetDeviceTopology() As Boolean
         Dim com As New CMDGetDeviceTopology
-        Dim types(254) As Integer
 
         If isOpened Then
             Try
                 ' Does nothing when the session is not open.
-                coreScanner.ExecCommand(5006, com.GetXml, OutXML, lastErrorCode)
+                coreScanner.ExecCommand(Command.GET_DEVICE_TOPOLOGY, com.GetXml, OutXML, lastErrorCode)
                 Dim t As ScannerTopology = XmlHelper.XmlDeserialize(Of ScannerTopology)(OutXML)
 
                 ' The list is rebuilt from scratch, and every scanner is announced as
@@ -318,7 +312,7 @@ Public Class BarcodeEngine
 
         Try
             Dim InXML As String = XmlHelper.XmlSerialize(Of CMDRegisterForEvents)(com)
-            coreScanner.ExecCommand(1001, InXML, OutXML, lastErrorCode)
+            coreScanner.ExecCommand(Command.REGISTER_FOR_EVENTS, InXML, OutXML, lastErrorCode)
         Catch ex As Exception
             lastErrorCode = 1
             AppLogger.LogMsg(LogLevel.Error, "An error occured while attempting to register for events.", ex)
