@@ -1,4 +1,4 @@
-' Shows BarcodeEngine (part 003) on the CoreScanner stand-in (stubs/CoreScanner): opens the engine,
+' Shows BarcodeEngine on the CoreScanner stand-in (stubs/CoreScanner): opens the engine,
 ' lists the connected scanners, runs the scanner commands, fetches the pairing image, then prints each
 ' barcode sent as a line to 127.0.0.1:CORESCANNER_PORT (default 9250) until Enter or, when given,
 ' the timeout in seconds.
