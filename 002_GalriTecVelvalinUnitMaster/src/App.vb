@@ -8,7 +8,7 @@ Public Module App
     Public Const ApplicationName As String = "UnitMaster"
     Public Const UM_LinearFeet As String = "LF"
     Public Const UM_Pieces As String = "PCs"
-    Public Const UM_UnitArea As String = "BF"
+    Public Const UM_BoardFeet As String = "BF"
 
     Private _configuration As AppConfiguration
 

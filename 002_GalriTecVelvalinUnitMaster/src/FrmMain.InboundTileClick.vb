@@ -24,10 +24,8 @@ Partial Public Class FrmMain
         Try
             Dim tileItem As TileItem = e.Item
 
-            Dim binNum As String = tileItem.Elements(0).Text
+            Dim lookupNum As String = tileItem.Elements(0).Text
             Dim itemNum As String = tileItem.Elements(1).Text
-
-            Dim lookupNum As String = binNum
 
             _coreClient.TicketLog_GetByLabelNum(lookupNum, tRes)
 
@@ -38,8 +36,7 @@ Partial Public Class FrmMain
                     ' result prints nothing.
                     If tFormShow.ShowDialog = DialogResult.OK Then
                         ' Reprint label
-                        Dim velvalinLabel As String = BuildVelvalinLabel(tRes.TicketResponse)
-                        _printerControl.SendLabelFormat(velvalinLabel)
+                        _printerControl.SendLabelFormat(BuildVelvalinLabel(tRes.TicketResponse))
                     End If
                 End Using
             Else
@@ -62,8 +59,7 @@ Partial Public Class FrmMain
                     Using tFormShow As New FrmTicket(Me, tRes.TicketResponse, True, True, False, tileItem, False)
                         If tFormShow.ShowDialog = DialogResult.OK Then
                             ' Reprint label
-                            Dim velvalinLabel As String = BuildVelvalinLabel(tRes.TicketResponse)
-                            _printerControl.SendLabelFormat(velvalinLabel)
+                            _printerControl.SendLabelFormat(BuildVelvalinLabel(tRes.TicketResponse))
                         End If
                     End Using
                 Else

@@ -32,7 +32,7 @@ Partial Public Class FrmMain
             If String.IsNullOrWhiteSpace(_productionRun.InboundUnits) = False Then
                 ' InboundUnits is a comma-separated list. A trailing or doubled comma yields blank
                 ' entries, which the check below skips.
-                Dim ids As List(Of String) = _productionRun.InboundUnits.Split(CChar(",")).ToList
+                Dim ids As List(Of String) = _productionRun.InboundUnits.Split(","c).ToList
                 For Each sId In ids
                     If String.IsNullOrWhiteSpace(sId) = False Then
 
@@ -47,7 +47,7 @@ Partial Public Class FrmMain
 
             If String.IsNullOrWhiteSpace(_productionRun.OutboundUnits) = False Then
 
-                Dim uids As List(Of String) = _productionRun.OutboundUnits.Split(CChar(",")).ToList
+                Dim uids As List(Of String) = _productionRun.OutboundUnits.Split(","c).ToList
                 For Each uid In uids
                     If String.IsNullOrWhiteSpace(uid) = False Then
                         ' Outbound IDs are passed exactly as stored, with no padding.
@@ -65,7 +65,7 @@ Partial Public Class FrmMain
 
 #Region " Main Form Events "
 
-#Region " Print Label Letology "
+#Region " Print Label Logic "
 
     Public Function BuildVelvalinLabel(VelvalinLabel As VelvalinLabel) As String
 
@@ -213,7 +213,7 @@ Partial Public Class FrmMain
 
         Try
             Dim resp As CoreResponse
-            Dim LPNResp As CoreProductionRunMasterResponse
+            Dim pairedRunResp As CoreProductionRunMasterResponse
 
             ' The unit lists are cleared before the run is saved as Closed, so a closed run has no
             ' units left to reprocess.
@@ -227,18 +227,18 @@ Partial Public Class FrmMain
             ' A run on "Partner" is paired with the "Eventory" run on the same MachineID, and the
             ' reverse. Closing one also closes the other, once its own update has succeeded.
             If _productionRun.MachineCenter = "Partner" AndAlso Not resp.IsError Then
-                _coreClient.ProductionRunMaster_GetByMachineCenterAndMachineID("Eventory", App.Configuration.MachineID, LPNResp)
+                _coreClient.ProductionRunMaster_GetByMachineCenterAndMachineID("Eventory", App.Configuration.MachineID, pairedRunResp)
 
-                If LPNResp.IsError = False AndAlso LPNResp.ProductionRunList IsNot Nothing Then
-                    If LPNResp.ProductionRunList.Count > 0 Then
+                If pairedRunResp.IsError = False AndAlso pairedRunResp.ProductionRunList IsNot Nothing Then
+                    If pairedRunResp.ProductionRunList.Count > 0 Then
 
                         ' Only the first run returned is checked, and only if it is not already
                         ' Closed.
-                        If LPNResp.ProductionRunList(0).Status <> "Closed" Then
+                        If pairedRunResp.ProductionRunList(0).Status <> "Closed" Then
 
                             ' _productionRun now refers to the linked run, so later code and the
                             ' error message use the linked run's ProdRun.
-                            _productionRun = LPNResp.ProductionRunList(0)
+                            _productionRun = pairedRunResp.ProductionRunList(0)
                             ' resp is reset so the check below reflects the linked run's update.
                             ' When no linked run is updated, resp still holds the first update's
                             ' result.
@@ -256,14 +256,14 @@ Partial Public Class FrmMain
                 End If
 
             ElseIf _productionRun.MachineCenter = "Eventory" AndAlso Not resp.IsError Then
-                _coreClient.ProductionRunMaster_GetByMachineCenterAndMachineID("Partner", App.Configuration.MachineID, LPNResp)
+                _coreClient.ProductionRunMaster_GetByMachineCenterAndMachineID("Partner", App.Configuration.MachineID, pairedRunResp)
 
-                If LPNResp.IsError = False AndAlso LPNResp.ProductionRunList IsNot Nothing Then
-                    If LPNResp.ProductionRunList.Count > 0 Then
+                If pairedRunResp.IsError = False AndAlso pairedRunResp.ProductionRunList IsNot Nothing Then
+                    If pairedRunResp.ProductionRunList.Count > 0 Then
 
-                        If LPNResp.ProductionRunList(0).Status <> "Closed" Then
+                        If pairedRunResp.ProductionRunList(0).Status <> "Closed" Then
 
-                            _productionRun = LPNResp.ProductionRunList(0)
+                            _productionRun = pairedRunResp.ProductionRunList(0)
                             resp = Nothing
 
                             _productionRun.InboundUnits = ""

@@ -81,7 +81,7 @@ Partial Public Class FrmMain
                     ' are dropped. For example, "00123" and "456" give ",123,456,". An empty list
                     ' gives "".
                     strInboundUnits &= ","
-                    strInboundUnits &= lUnit.InboundUnit.ToString().TrimStart("0"c)
+                    strInboundUnits &= lUnit.InboundUnit.TrimStart("0"c)
 
                 Next
                 mInboundUnits = strInboundUnits & ","
@@ -98,10 +98,10 @@ Partial Public Class FrmMain
             If ScannedLabels.Count > 0 Then
                 Dim strOutboundUnits As String
                 strOutboundUnits = String.Empty
-                Dim lInbound As String
-                For Each lInbound In ScannedLabels
+                Dim lOutbound As String
+                For Each lOutbound In ScannedLabels
                     strOutboundUnits &= ","
-                    strOutboundUnits &= lInbound.ToString().TrimStart("0"c)
+                    strOutboundUnits &= lOutbound.TrimStart("0"c)
 
                 Next
                 mOutboundUnits = strOutboundUnits & ","
@@ -142,7 +142,7 @@ Partial Public Class FrmMain
 
             End If
 
-            ' Defect#3004 - Open Unclosed Production Run for Same Machine, Different Operators
+            ' Open Unclosed Production Run for Same Machine, Different Operators
             If _productionRun.MachineCenter = MachineCenters.Board.UnitMaster_Mapped Or _productionRun.MachineCenter = MachineCenters.Board.UnitMasterLogon_Mapped Then
                 If _productionRun.MachineCenter = MachineCenters.Board.UnitMaster_Mapped Then
                     _productionRun.MachineCenter = MachineCenters.Board.UnitMasterLogon_Mapped
@@ -194,7 +194,6 @@ Partial Public Class FrmMain
                     _productionRun.MachineCenter = MachineCenters.Board.UnitMasterLogon_Mapped
                 End If
             End If
-            ' Defect#3004 - End
         End If
 
         ' The result is always Nothing.
@@ -212,7 +211,7 @@ Partial Public Class FrmMain
         ShutdownBarcodeEngine()
         DisconnectBarcodeRepeater()
 
-        ' DEF-2471 - Unit Master App Remains Open in Operating System
+        ' Keeps the Unit Master app from remaining open in the operating system.
         ActivityLogger.Log("Stopping Unit Master application...")
         ' Every other process with this application's name and an empty main window title is
         ' killed. Only windowless instances are ended; this one still has to save its window state.

@@ -9,15 +9,15 @@ Partial Public Class FrmMain
     ''' Failures are reported to the user and logged but not rethrown. The caller cannot tell
     ''' whether the update succeeded.
     ''' </summary>
-    Private Sub SaveUnitMaster(ByRef unitMasterRecord As RenleTro.Velvalin.Core.UnitMaster, resp As Integer, Optional tile As TileItem = Nothing)
+    Private Sub SaveUnitMaster(ByRef unitMasterRecord As RenleTro.Velvalin.Core.UnitMaster, unusedMaterialAmt As Integer, Optional tile As TileItem = Nothing)
         Dim coreResp As CoreResponse
         Try
             ' The inbound tile is refreshed only after Core accepts the update.
             If _coreClient.UnitMaster_Update(unitMasterRecord, coreResp) Then
                 If tile IsNot Nothing Then
-                    UpdateInboundTile(unitMasterRecord.InboundUnit, resp.ToString(), tile)
+                    UpdateInboundTile(unitMasterRecord.InboundUnit, unusedMaterialAmt.ToString(), tile)
                 Else
-                    UpdateInboundTile(unitMasterRecord.InboundUnit, resp.ToString(), Nothing)
+                    UpdateInboundTile(unitMasterRecord.InboundUnit, unusedMaterialAmt.ToString(), Nothing)
                 End If
             Else
                 RenleTro.Windows.Forms.BigMessageBox.Show("Unable to update the UnitMaster", "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 0)
@@ -30,20 +30,18 @@ Partial Public Class FrmMain
     End Sub
     Public Sub RemoveOutboundTile(title As String, clickedTile As TileItem)
         Try
-            Dim outputQuantityText As String
+            Dim labelNumText As String
             Dim output As Integer
             Dim outboundLabel As VelvalinLabel
 
-            ' The first tile element holds the quantity text. The second holds text from which
-            ' ExtractNumber takes the output amount.
-            Dim firstElement = clickedTile.Elements(0)
-            Dim secondElement = clickedTile.Elements(1)
-            outputQuantityText = firstElement.Text
-            output = ExtractNumber(secondElement.Text)
+            ' The first tile element holds the label number, empty until printed. The second holds
+            ' text from which ExtractNumber takes the output amount.
+            labelNumText = clickedTile.Elements(0).Text
+            output = ExtractNumber(clickedTile.Elements(1).Text)
 
-            ' Output is subtracted only when the tile carries quantity text. This keeps
+            ' Output is subtracted only when the tile carries a label number. This keeps
             ' TotalOutput equal to the sum of the remaining tiles.
-            If outputQuantityText <> "" Then
+            If labelNumText <> "" Then
                 TotalOutput -= output
                 lblUMUsed.Text = "UM Amount Used: " + TotalOutput.ToString + " " + mMachineCenter.OutputQuantityUnit
             End If
@@ -132,8 +130,8 @@ Partial Public Class FrmMain
     Private Sub UpdateViewForState(sender As Object, e As EventArgs) Handles btnExitTreeView.Click
         Try
             btnExitTreeView.Visible = False
-            ' The zero state value shows the Core wait warning and then falls to the Else branch.
-            If _currentState = 0 Then lblCoreWaitWarning.Visible = True
+            ' Startup shows the Core wait warning and then falls to the Else branch.
+            If _currentState = SysState.Startup Then lblCoreWaitWarning.Visible = True
             ' Each state restores its own set of buttons, because entering the tree view hid all
             ' of them.
             If _currentState = SysState.Processing Then
@@ -161,7 +159,7 @@ Partial Public Class FrmMain
         Me.Close()
     End Sub
 
-    Private Sub OpenOptions(b As Object, c As EventArgs) Handles mnuOptions.Click
+    Private Sub OpenOptions(sender As Object, e As EventArgs) Handles mnuOptions.Click
         Try
             Dim tmpResourceCode As String = App.Configuration.InstalledResourceCode
             Dim CancelledWorks As Boolean = False
@@ -337,7 +335,7 @@ Partial Public Class FrmMain
 
     Private Function LoadOrCreateProductionRun()
         Try
-            Dim tmpProdRun As Boolean = True
+            Dim createNewRun As Boolean = True
 
             Dim response As CoreProductionRunMasterResponse
             Dim tmpProdMaster As ProductionRunMaster
@@ -351,14 +349,13 @@ Partial Public Class FrmMain
                 If response.ProductionRunList.Item(0).Status <> "Closed" AndAlso response.ProductionRunList.Item(0).MachineCenter = App.Configuration.MachineCenter Then
                     _productionRun = response.ProductionRunList.Item(0)
                     lblProductionRun.Text = "Current Production Run: " + response.ProductionRunList.Item(0).ProdRun.ToString
-                    tmpProdRun = False
+                    createNewRun = False
                 End If
             End If
 
-            If tmpProdRun Then
-                Dim tmpInt As Integer
+            If createNewRun Then
+                Dim nextRunNumber As Integer
 
-                tmpProdMaster = New ProductionRunMaster()
                 ' The new run is numbered "1" only when Core returns no runs at all. If the first
                 ' run was closed or belongs to another center, numbering continues from it.
                 If response.ProductionRunList Is Nothing OrElse response.ProductionRunList.Count = 0 Then
@@ -383,9 +380,9 @@ Partial Public Class FrmMain
                     ' Every character except digits and '.' is stripped, and the rest is parsed
                     ' and incremented. For example, "Run #: 7" becomes "7", so the new run is "Run
                     ' #: 8", and the first run "1" leads to "Run #: 2".
-                    tmpInt = Convert.ToInt32(System.Text.RegularExpressions.Regex.Replace(response.ProductionRunList.Item(0).ProdRun, "[^.0123456789]", "")) + 1
+                    nextRunNumber = Convert.ToInt32(System.Text.RegularExpressions.Regex.Replace(response.ProductionRunList.Item(0).ProdRun, "[^.0123456789]", "")) + 1
                     tmpProdMaster = New ProductionRunMaster() With {
-                      .ProdRun = "Run #: " + tmpInt.ToString,
+                      .ProdRun = "Run #: " + nextRunNumber.ToString,
                       .MachineID = App.Configuration.MachineID,
                       .MachineCenter = App.Configuration.MachineCenter,
                       .StationName = "",

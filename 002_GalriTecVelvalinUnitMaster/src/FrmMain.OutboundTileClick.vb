@@ -10,28 +10,28 @@ Partial Public Class FrmMain
     ''' A tile still in PrintQueue gets a new label number, unit rows, a saved ticket and a printed
     ''' label. Any other tile is looked up by its number and can be reprinted.
     ''' </summary>
-    Private Sub TileItem_ItemClick(ByVal b As Object, ByVal c As TileItemEventArgs)
+    Private Sub TileItem_ItemClick(ByVal sender As Object, ByVal e As TileItemEventArgs)
 
         Try
 
-            Dim bIsAuctionMaterial As Boolean = False
-            Dim aEv As TileItem = c.Item
-            Dim FilterIdentifier As String = aEv.Elements(0).Text
-            Dim IdentifierVal As String = aEv.Elements(1).Text
+            Dim isQueuedTile As Boolean = False
+            Dim clickedTile As TileItem = e.Item
+            Dim tileLabelNum As String = clickedTile.Elements(0).Text
+            Dim tileQuantityText As String = clickedTile.Elements(1).Text
 
-            Dim LabelTileMap As New Dictionary(Of VelvalinLabel, VelvalinLabel)
+            Dim editedLabels As New Dictionary(Of VelvalinLabel, VelvalinLabel)
             Dim DupLabelOrigDetails As New Dictionary(Of VelvalinLabel, VelvalinLabel)
 
             For Each LabelQueued As VelvalinLabel In PrintQueue.ToList() ' a copy: Remove in FrmTicket takes the label out of PrintQueue
                 ' Reference comparison: only the exact object stored in the tile's Tag matches,
                 ' not an equal copy.
-                If LabelQueued Is aEv.Tag Then
-                    bIsAuctionMaterial = True
+                If LabelQueued Is clickedTile.Tag Then
+                    isQueuedTile = True
 
-                    Using tForm As New FrmTicket(Me, LabelQueued, False, False, False, aEv, _isAutoClicking)
+                    Using tForm As New FrmTicket(Me, LabelQueued, False, False, False, clickedTile, _isAutoClicking)
                         If tForm.ShowDialog() = DialogResult.OK Then
 
-                            LabelTileMap(LabelQueued) = tForm.mVelvalinLabel
+                            editedLabels(LabelQueued) = tForm.mVelvalinLabel
 
                             'NEED THIS BEFORE INSERTION
                             '************************************************************
@@ -250,7 +250,7 @@ Partial Public Class FrmMain
 
                             ' Read from the tile's second text element as it was when the tile was
                             ' clicked.
-                            Dim RemainingUnusedMaterial As Integer = CInt(ExtractNumber(IdentifierVal))
+                            Dim RemainingUnusedMaterial As Integer = ExtractNumber(tileQuantityText)
 
                             ' Walks _unitMasters in order and links each unit that has leftover
                             ' material to this label. Remaining 100 with leftovers 40, 50, 30: 40
@@ -301,11 +301,10 @@ Partial Public Class FrmMain
                             _coreClient.TicketLog_Insert(tForm.mVelvalinLabel, r)
 
                             If Not r.IsError Then
-                                Dim bLabel As String = BuildVelvalinLabel(tForm.mVelvalinLabel)
-                                _printerControl.SendLabelFormat(bLabel)
+                                _printerControl.SendLabelFormat(BuildVelvalinLabel(tForm.mVelvalinLabel))
                                 ScannedLabels.Add(tForm.mVelvalinLabel.LabelNum)
-                                aEv.AppearanceItem.Normal.BackColor = Color.DarkGreen
-                                aEv.Checked = True
+                                clickedTile.AppearanceItem.Normal.BackColor = Color.DarkGreen
+                                clickedTile.Checked = True
 
                                 ' TotalOutput grows only for BF, FT and LF, using the same CInt
                                 ' rounding as above.
@@ -320,32 +319,32 @@ Partial Public Class FrmMain
                                 End If
 
 
-                                If aEv.Elements.Count > 0 Then aEv.Elements(0).Text = LabelQueued.LabelNum
+                                If clickedTile.Elements.Count > 0 Then clickedTile.Elements(0).Text = LabelQueued.LabelNum
 
                                 If mMachineCenter.OutputQuantityUnit = "FT" Then
-                                    IdentifierVal = LabelQueued.LF & " FT"
+                                    tileQuantityText = LabelQueued.LF & " FT"
                                 ElseIf mMachineCenter.OutputQuantityUnit = "LF" Then
-                                    IdentifierVal = LabelQueued.LF & " LF"
+                                    tileQuantityText = LabelQueued.LF & " LF"
                                 ElseIf mMachineCenter.OutputQuantityUnit = "BF" Then
-                                    IdentifierVal = LabelQueued.BF & " BF"
+                                    tileQuantityText = LabelQueued.BF & " BF"
                                 End If
 
 
-                                If aEv.Elements.Count > 1 Then
-                                    aEv.Elements(1).Text = IdentifierVal
+                                If clickedTile.Elements.Count > 1 Then
+                                    clickedTile.Elements(1).Text = tileQuantityText
                                 Else
                                     Dim newel As New TileItemElement
-                                    newel.Text = IdentifierVal
+                                    newel.Text = tileQuantityText
                                     newel.TextAlignment = TileItemContentAlignment.MiddleCenter
 
-                                    aEv.Elements.Add(newel)
+                                    clickedTile.Elements.Add(newel)
                                 End If
 
-                                aEv.AppearanceItem.Normal.Font = New Font("Segoe UI", 11, FontStyle.Regular)
+                                clickedTile.AppearanceItem.Normal.Font = New Font("Segoe UI", 11, FontStyle.Regular)
                                 ' The Tag still points at the label after it leaves PrintQueue. A
                                 ' later click on this tile then finds no match and takes the
                                 ' lookup-and-reprint path below.
-                                aEv.Tag = LabelQueued
+                                clickedTile.Tag = LabelQueued
                                 PrintQueue.Remove(LabelQueued)
                                 ' Leaves the loop right after PrintQueue was changed, so the
                                 ' enumeration does not continue over it.
@@ -360,27 +359,27 @@ Partial Public Class FrmMain
 
                             ' On cancel, each mapped queued label is replaced in PrintQueue by its
                             ' edited copy.
-                            For Each MappedLabel As KeyValuePair(Of VelvalinLabel, VelvalinLabel) In LabelTileMap
+                            For Each MappedLabel As KeyValuePair(Of VelvalinLabel, VelvalinLabel) In editedLabels
                                 PrintQueue.Remove(MappedLabel.Key)
                                 PrintQueue.Add(MappedLabel.Value)
                             Next
 
                             If mMachineCenter.OutputQuantityUnit = "FT" Then
-                                IdentifierVal = LabelQueued.LF & " FT"
+                                tileQuantityText = LabelQueued.LF & " FT"
                             ElseIf mMachineCenter.OutputQuantityUnit = "LF" Then
-                                IdentifierVal = LabelQueued.LF & " LF"
+                                tileQuantityText = LabelQueued.LF & " LF"
                             ElseIf mMachineCenter.OutputQuantityUnit = "BF" Then
-                                IdentifierVal = LabelQueued.BF & " BF"
+                                tileQuantityText = LabelQueued.BF & " BF"
                             End If
 
-                            If aEv.Elements.Count > 1 Then
-                                aEv.Elements(1).Text = IdentifierVal
+                            If clickedTile.Elements.Count > 1 Then
+                                clickedTile.Elements(1).Text = tileQuantityText
                             Else
                                 Dim newel As New TileItemElement
-                                newel.Text = IdentifierVal
+                                newel.Text = tileQuantityText
                                 newel.TextAlignment = TileItemContentAlignment.MiddleCenter
 
-                                aEv.Elements.Add(newel)
+                                clickedTile.Elements.Add(newel)
                             End If
 
                         End If
@@ -390,26 +389,25 @@ Partial Public Class FrmMain
 
             ' The tile was not in PrintQueue, so it stands for an existing ticket that can be
             ' viewed and reprinted.
-            If Not bIsAuctionMaterial Then
+            If Not isQueuedTile Then
 
                 'This is a standard label
 
-                FilterIdentifier = If(FilterIdentifier = "", CStr(CurrentLabelNum), FilterIdentifier)
+                tileLabelNum = If(tileLabelNum = "", CStr(CurrentLabelNum), tileLabelNum)
 
                 Dim r As CoreTicketLogResponse
                 ' An empty first element falls back to CurrentLabelNum. The lookup tries six-digit
                 ' padding first, then five, so "42" is tried as "000042" and then "00042".
                 ' Identifiers already six or more characters long are sent unchanged both times.
-                _coreClient.TicketLog_GetByLabelNum(FilterIdentifier.ToString.PadLeft(6, "0"), r)
+                _coreClient.TicketLog_GetByLabelNum(tileLabelNum.PadLeft(6, "0"), r)
 
                 If Not r.IsError AndAlso Not r.TicketResponse Is Nothing Then
 
-                    Using tForm As New FrmTicket(Me, r.TicketResponse, True, False, False, aEv, False)
+                    Using tForm As New FrmTicket(Me, r.TicketResponse, True, False, False, clickedTile, False)
 
                         If tForm.ShowDialog() = DialogResult.OK Then
 
-                            Dim bLabel As String = BuildVelvalinLabel(r.TicketResponse)
-                            _printerControl.SendLabelFormat(bLabel)
+                            _printerControl.SendLabelFormat(BuildVelvalinLabel(r.TicketResponse))
 
                         End If
 
@@ -418,17 +416,16 @@ Partial Public Class FrmMain
                     Exit Sub
                 End If
 
-                _coreClient.TicketLog_GetByLabelNum(FilterIdentifier.ToString.PadLeft(5, "0"), r)
+                _coreClient.TicketLog_GetByLabelNum(tileLabelNum.PadLeft(5, "0"), r)
 
 
                 If Not r.IsError AndAlso Not r.TicketResponse Is Nothing Then
 
-                    Using tForm As New FrmTicket(Me, r.TicketResponse, True, False, False, aEv, False)
+                    Using tForm As New FrmTicket(Me, r.TicketResponse, True, False, False, clickedTile, False)
 
                         If tForm.ShowDialog() = DialogResult.OK Then
 
-                            Dim bLabel As String = BuildVelvalinLabel(r.TicketResponse)
-                            _printerControl.SendLabelFormat(bLabel)
+                            _printerControl.SendLabelFormat(BuildVelvalinLabel(r.TicketResponse))
 
                         End If
 
@@ -438,7 +435,7 @@ Partial Public Class FrmMain
 
                 Else
 
-                    BigMessageBox.Show("Could not find labelnum " & FilterIdentifier & vbNewLine & r.ErrMsg, "Error", MessageBoxButtons.OK, MessageBoxIcon.None)
+                    BigMessageBox.Show("Could not find labelnum " & tileLabelNum & vbNewLine & r.ErrMsg, "Error", MessageBoxButtons.OK, MessageBoxIcon.None)
 
                 End If
 

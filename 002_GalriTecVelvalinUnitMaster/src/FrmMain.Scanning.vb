@@ -10,14 +10,14 @@ Imports GalriTec.Velvalin.UnitMaster.App
 Partial Public Class FrmMain
     Inherits System.Windows.Forms.Form
 
-    Private Sub ProcessScannedUnit(b As String)
+    Private Sub ProcessScannedUnit(barcode As String)
         Try
             Dim ur As New CoreUnitMasterResponse
             If _coreClient IsNot Nothing Then
                 ' The scanned number is looked up as both an inbound and an outbound unit. A
                 ' non-numeric barcode makes CLng throw, and the error is only logged below with no
                 ' message to the operator. With no core client the scan is ignored.
-                _coreClient.UnitMaster_GetByInboundAndOutboundUnit(CLng(b), CLng(b), ur)
+                _coreClient.UnitMaster_GetByInboundAndOutboundUnit(CLng(barcode), CLng(barcode), ur)
                 If Not ur.IsError Then
                     If ur.UnitMasterList IsNot Nothing AndAlso
                         ur.UnitMasterList.Count > 0 Then
@@ -26,18 +26,18 @@ Partial Public Class FrmMain
 
 
                             Dim tickResponse As New CoreTicketLogResponse
-                            _coreClient.TicketLog_GetByLabelNum(b, tickResponse)
+                            _coreClient.TicketLog_GetByLabelNum(barcode, tickResponse)
                             Dim useTickLF As Boolean = False
                             Dim useTickBF As Boolean = False
 
                             If cUnit.UnusedMaterialAmt > 0 Then
-                                ' Units differ. An area-measured unit takes the ticket's LF value.
+                                ' Units differ. A board-feet unit takes the ticket's LF value.
                                 ' When both the machine center's unit and the unit's own contain
                                 ' LF, LF is used. Any other mix takes BF.
                                 If mMachineCenter.InputQuantityUnit <> cUnit.MaterialUM Then
                                     'measurements are different
                                     If tickResponse.TicketResponse IsNot Nothing Then
-                                        If cUnit.MaterialUM = UM_UnitArea Then
+                                        If cUnit.MaterialUM = UM_BoardFeet Then
                                             useTickLF = True
                                         ElseIf mMachineCenter.InputQuantityUnit.Contains(UM_LinearFeet) And cUnit.MaterialUM.Contains(UM_LinearFeet) Then
                                             useTickLF = True
@@ -46,11 +46,11 @@ Partial Public Class FrmMain
                                         End If
                                     End If
                                 Else
-                                    ' Units match. An area-measured unit stays in BF and anything
+                                    ' Units match. A board-feet unit stays in BF and anything
                                     ' else in LF. No ticket means neither flag is set, and the
                                     ' stored amount is used as it stands.
                                     If tickResponse.TicketResponse IsNot Nothing Then
-                                        If cUnit.MaterialUM = UM_UnitArea Then
+                                        If cUnit.MaterialUM = UM_BoardFeet Then
                                             useTickBF = True
 
                                         Else
@@ -86,7 +86,7 @@ Partial Public Class FrmMain
                             End If
                             'ensure that total input is correct by using correct unit
                             If tickResponse.TicketResponse IsNot Nothing Then
-                                If mMachineCenter.InputQuantityUnit = UM_UnitArea Then
+                                If mMachineCenter.InputQuantityUnit = UM_BoardFeet Then
                                     TotalInput += tickResponse.TicketResponse.BF
                                 Else
                                     TotalInput += tickResponse.TicketResponse.LF
@@ -96,10 +96,10 @@ Partial Public Class FrmMain
                             End If
 
 
-                            AddInboundTile(b, cUnit.UnusedMaterialAmt.ToString & " " & mMachineCenter.InputQuantityUnit)
+                            AddInboundTile(barcode, cUnit.UnusedMaterialAmt.ToString & " " & mMachineCenter.InputQuantityUnit)
                             _unitMasters.Add(cUnit)
                             'label in second column should show previously scanned unit
-                            lblPrevScanUnit.Text = "Previously Scanned Unit: " & b
+                            lblPrevScanUnit.Text = "Previously Scanned Unit: " & barcode
                             MaterialAmtLeft += cUnit.UnusedMaterialAmt
                             ConsumeMaterial(False, 0, Nothing)
                             'here we want to check the ticketLog to show dimensional qualities of input
@@ -119,7 +119,7 @@ Partial Public Class FrmMain
                         End If
 
                     Else
-                        Using fi As New FrmInput(b)
+                        Using fi As New FrmInput(barcode)
                             If fi.ShowDialog() = DialogResult.OK Then
                                 Dim userInputAmt As String = fi.UserInput
                                 If userInputAmt IsNot Nothing Then
@@ -127,13 +127,13 @@ Partial Public Class FrmMain
                                     ' The new unit uses the scanned number for both its inbound
                                     ' and outbound unit. A typed amount that isn't an integer
                                     ' makes CInt throw, and the error goes to the outer handler.
-                                    Dim newUnit As New RenleTro.Velvalin.Core.UnitMaster(_productionRun.ProdRun, CLng(b), CLng(b), Nothing, "", CInt(userInputAmt), mMachineCenter.InputQuantityUnit, "", 0, mMachineCenter.MachineCenter, "", "")
+                                    Dim newUnit As New RenleTro.Velvalin.Core.UnitMaster(_productionRun.ProdRun, CLng(barcode), CLng(barcode), Nothing, "", CInt(userInputAmt), mMachineCenter.InputQuantityUnit, "", 0, mMachineCenter.MachineCenter, "", "")
                                     If _coreClient.UnitMaster_Insert(newUnit, cRes) Then
                                         _unitMasters.Add(newUnit)
-                                        AddInboundTile(b, newUnit.UnusedMaterialAmt.ToString & " " & mMachineCenter.InputQuantityUnit)
+                                        AddInboundTile(barcode, newUnit.UnusedMaterialAmt.ToString & " " & mMachineCenter.InputQuantityUnit)
 
                                         'label in second column should show previously scanned unit
-                                        lblPrevScanUnit.Text = "Previously Scanned Unit: " & b
+                                        lblPrevScanUnit.Text = "Previously Scanned Unit: " & barcode
                                         MaterialAmtLeft += newUnit.UnusedMaterialAmt
                                         ' A manually entered unit counts in full toward both
                                         ' totals because it has no ticket to convert from.
@@ -156,13 +156,13 @@ Partial Public Class FrmMain
             AppLogger.LogMsg(LogLevel.Error, "Error Getting Unit After Inbound Barcode: {0}", ex)
         End Try
     End Sub
-    Private Sub LoadOutboundTicket(b As String)
+    Private Sub LoadOutboundTicket(barcode As String)
         Try
 
             Dim tickResponse As New CoreTicketLogResponse
             ' Labels are tried zero-padded to 6 digits first, then to 5. PadLeft leaves longer
             ' barcodes unchanged. ScannedLabels stores the barcode as scanned, without padding.
-            _coreClient.TicketLog_GetByLabelNum(b.PadLeft(6, "0"c), tickResponse)
+            _coreClient.TicketLog_GetByLabelNum(barcode.PadLeft(6, "0"c), tickResponse)
             If Not tickResponse.IsError AndAlso tickResponse.TicketResponse IsNot Nothing Then
                 If mMachineCenter.OutputQuantityUnit = UM_LinearFeet Then
                     AddOutboundTile(tickResponse.TicketResponse.LF & " " & "LF", tickResponse.TicketResponse, True)
@@ -170,25 +170,25 @@ Partial Public Class FrmMain
                     ' Piece counts are read from the ticket's LF field. Any output unit not listed
                     ' here shows only "Scanned".
                     AddOutboundTile(tickResponse.TicketResponse.LF & " Pieces", tickResponse.TicketResponse, True)
-                ElseIf mMachineCenter.OutputQuantityUnit = UM_UnitArea Then
+                ElseIf mMachineCenter.OutputQuantityUnit = UM_BoardFeet Then
                     AddOutboundTile(tickResponse.TicketResponse.BF & " " & "BF", tickResponse.TicketResponse, True)
                 Else
                     AddOutboundTile("Scanned", tickResponse.TicketResponse, True)
                 End If
-                ScannedLabels.Add(b)
+                ScannedLabels.Add(barcode)
             Else
-                _coreClient.TicketLog_GetByLabelNum(b.PadLeft(5, "0"c), tickResponse)
+                _coreClient.TicketLog_GetByLabelNum(barcode.PadLeft(5, "0"c), tickResponse)
                 If Not tickResponse.IsError AndAlso tickResponse.TicketResponse IsNot Nothing Then
                     If mMachineCenter.OutputQuantityUnit = UM_LinearFeet Then
                         AddOutboundTile(tickResponse.TicketResponse.LF & " " & "LF", tickResponse.TicketResponse, True)
                     ElseIf mMachineCenter.OutputQuantityUnit = UM_Pieces Then
                         AddOutboundTile(tickResponse.TicketResponse.LF & " Pieces", tickResponse.TicketResponse, True)
-                    ElseIf mMachineCenter.OutputQuantityUnit = UM_UnitArea Then
+                    ElseIf mMachineCenter.OutputQuantityUnit = UM_BoardFeet Then
                         AddOutboundTile(tickResponse.TicketResponse.BF & " " & "BF", tickResponse.TicketResponse, True)
                     Else
                         AddOutboundTile("Scanned", tickResponse.TicketResponse, True)
                     End If
-                    ScannedLabels.Add(b)
+                    ScannedLabels.Add(barcode)
                 Else
                     ' The error text comes from the 5-digit lookup, the last one tried.
                     BigMessageBox.Show("Error Getting Ticket Info For Scanned Barcode: " & tickResponse.ErrMsg & " Tile was not created.", "Error: Ticket Not Found.", buttons:=MessageBoxButtons.OK + MessageBoxIcon.Error)
@@ -243,16 +243,16 @@ Partial Public Class FrmMain
             ' This pause runs on the UI thread whenever it is called from a marshalled event, so
             ' the form freezes for half a second.
             System.Threading.Thread.Sleep(500)
-            Dim tmpStatusBool As Boolean = False
+            Dim scannerConnected As Boolean = False
             ' A True argument is trusted as given. False falls back to the engine's count, so
             ' another scanner that is still attached keeps the status operational.
             If isConnected Then
-                tmpStatusBool = isConnected
+                scannerConnected = isConnected
             ElseIf _barcodeEngine IsNot Nothing Then
-                tmpStatusBool = _barcodeEngine.NumberOfConnectedScanners > 0
+                scannerConnected = _barcodeEngine.NumberOfConnectedScanners > 0
 
             End If
-            If tmpStatusBool Then
+            If scannerConnected Then
                 If Not lblBarcodeStatus.Text.EndsWith("OPERATIONAL") Then
                     ActivityLogger.Log("Barcode Scanner Connection Detected.")
                 End If
@@ -261,10 +261,9 @@ Partial Public Class FrmMain
                     ActivityLogger.Log("Barcode Scanner Connection Lost.")
                 End If
             End If
-            Dim tmpStatusText As String = String.Format("BARCODE SCANNER" & vbCrLf & "{0}", If(tmpStatusBool, "OPERATIONAL", "DISCONNECTED"))
-            lblBarcodeStatus.Text = tmpStatusText
-            lblBarcodeStatus.ForeColor = If(tmpStatusBool, Color.Black, Color.White)
-            lblBarcodeStatus.BackColor = If(tmpStatusBool, Color.LimeGreen, Color.Red)
+            lblBarcodeStatus.Text = String.Format("BARCODE SCANNER" & vbCrLf & "{0}", If(scannerConnected, "OPERATIONAL", "DISCONNECTED"))
+            lblBarcodeStatus.ForeColor = If(scannerConnected, Color.Black, Color.White)
+            lblBarcodeStatus.BackColor = If(scannerConnected, Color.LimeGreen, Color.Red)
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.Error, "Error Updating Bar Code Status: {0}", ex)
         End Try

@@ -237,7 +237,7 @@ Partial Public Class FrmMain
             _printerControl = New PrinterControl(printerConfig)
             ' Handlers are attached before Start so that events raised while the printer starts up
             ' reach the form.
-            AddHandler _printerControl.ConnectionStatusChanged, AddressOf Me.OnConnectionStatusChanged
+            AddHandler _printerControl.ConnectionStatusChanged, AddressOf Me.OnPrinterConnectionStatusChanged
             AddHandler _printerControl.LabelPrinted, AddressOf Me.OnLabelPrinted
             AddHandler _printerControl.PrintQueueEmpty, AddressOf Me.OnPrintQueueEmpty
             AddHandler _printerControl.StatusChange, AddressOf Me.OnPrinterStatusChanged
@@ -251,7 +251,7 @@ Partial Public Class FrmMain
         Try
             ' Handlers are removed first, so no printer callbacks reach the form while it shuts
             ' down.
-            RemoveHandler _printerControl.ConnectionStatusChanged, AddressOf Me.OnConnectionStatusChanged
+            RemoveHandler _printerControl.ConnectionStatusChanged, AddressOf Me.OnPrinterConnectionStatusChanged
             RemoveHandler _printerControl.LabelPrinted, AddressOf Me.OnLabelPrinted
             RemoveHandler _printerControl.PrintQueueEmpty, AddressOf Me.OnPrintQueueEmpty
             RemoveHandler _printerControl.StatusChange, AddressOf Me.OnPrinterStatusChanged
@@ -276,11 +276,11 @@ Partial Public Class FrmMain
         End Try
     End Sub
 
-    Private Sub OnConnectionStatusChanged(ByVal Printer As PrinterControl, ByVal IsConnected As Boolean)
+    Private Sub OnPrinterConnectionStatusChanged(ByVal Printer As PrinterControl, ByVal IsConnected As Boolean)
         If InvokeRequired Then
             ' Printer events can arrive off the UI thread. BeginInvoke posts the call back to the
             ' UI thread without blocking the printer's thread.
-            BeginInvoke(New PrinterControl.ConnectionStatusChangedDelegate(AddressOf Me.OnConnectionStatusChanged), Printer, IsConnected)
+            BeginInvoke(New PrinterControl.ConnectionStatusChangedDelegate(AddressOf Me.OnPrinterConnectionStatusChanged), Printer, IsConnected)
         Else
             RefreshPrinterStatus()
         End If
@@ -294,10 +294,10 @@ Partial Public Class FrmMain
                 ' Printer info is updated only in the Idle state. Other states leave the label
                 ' text unchanged.
                 If State = PrinterControl.CtrlState.Idle Then
-                    _pendingText = _printerControl.PrinterSerialNbr
-                    _currentText = _printerControl.PrinterMAC
+                    _printerSerialNumber = _printerControl.PrinterSerialNbr
+                    _printerMac = _printerControl.PrinterMAC
 
-                    UpdatePrinterInfo(_pendingText & My.Resources.Main_UpdatePrinterInfo__2 & _currentText)
+                    UpdatePrinterInfo(_printerSerialNumber & My.Resources.Main_UpdatePrinterInfo__2 & _printerMac)
                 End If
             End If
         Catch ex As Exception
@@ -316,38 +316,38 @@ Partial Public Class FrmMain
         Try
             ' These defaults match the Initializing case. Case Else shows any unlisted state in
             ' red.
-            Dim ST As String = My.Resources.AppControls_UpdatePrinterInfo_ST_Text_Initializing
-            Dim ForeColor As Color = Color.Black
-            Dim BackColor As Color = Color.Yellow
+            Dim stateText As String = My.Resources.AppControls_UpdatePrinterInfo_ST_Text_Initializing
+            Dim textColor As Color = Color.Black
+            Dim fillColor As Color = Color.Yellow
             Select Case PrinterState
                 Case PrinterControl.CtrlState.Initializing
-                    ST = My.Resources.AppControls_UpdatePrinterInfo_ST_Text_Initializing
-                    ForeColor = Color.Black
-                    BackColor = Color.Yellow
+                    stateText = My.Resources.AppControls_UpdatePrinterInfo_ST_Text_Initializing
+                    textColor = Color.Black
+                    fillColor = Color.Yellow
                 Case PrinterControl.CtrlState.Stopped
-                    ST = My.Resources.AppControls__UpdatePrinterInfo_Text__2
-                    ForeColor = Color.White
-                    BackColor = Color.Red
+                    stateText = My.Resources.AppControls__UpdatePrinterInfo_Text__2
+                    textColor = Color.White
+                    fillColor = Color.Red
                 Case PrinterControl.CtrlState.Faulted
-                    ST = My.Resources.AppControls__UpdatePrinterInfo_Text__3
-                    ForeColor = Color.White
-                    BackColor = Color.Red
+                    stateText = My.Resources.AppControls__UpdatePrinterInfo_Text__3
+                    textColor = Color.White
+                    fillColor = Color.Red
                 Case PrinterControl.CtrlState.Idle
-                    ST = My.Resources.AppControls_UpdatePrinterInfo_ST_Text_Idle
-                    ForeColor = Color.Black
-                    BackColor = Color.LightGreen
+                    stateText = My.Resources.AppControls_UpdatePrinterInfo_ST_Text_Idle
+                    textColor = Color.Black
+                    fillColor = Color.LightGreen
                 Case PrinterControl.CtrlState.PrintingLabel
-                    ST = My.Resources.AppControls__UpdatePrinterInfo_Text__4
-                    ForeColor = Color.Black
-                    BackColor = Color.Green
+                    stateText = My.Resources.AppControls__UpdatePrinterInfo_Text__4
+                    textColor = Color.Black
+                    fillColor = Color.Green
                 Case Else
-                    ST = My.Resources.AppControls__UpdatePrinterInfo_Text__5
-                    ForeColor = Color.White
-                    BackColor = Color.Red
+                    stateText = My.Resources.AppControls__UpdatePrinterInfo_Text__5
+                    textColor = Color.White
+                    fillColor = Color.Red
             End Select
-            lblPrinterStatus.Text = My.Resources.AppControls__UpdatePrinterInfo_Text__6 & ST
-            lblPrinterStatus.ForeColor = ForeColor
-            lblPrinterStatus.BackColor = BackColor
+            lblPrinterStatus.Text = My.Resources.AppControls__UpdatePrinterInfo_Text__6 & stateText
+            lblPrinterStatus.ForeColor = textColor
+            lblPrinterStatus.BackColor = fillColor
         Catch ex As Exception
             AppLogger.LogMsg(LogLevel.Warning, My.Resources.AppControls__UpdatePrinterInfo_Text__7, Text, ex.Message & vbCrLf & ex.ToString)
             Return
@@ -365,12 +365,10 @@ Partial Public Class FrmMain
                 ActivityLogger.Log(My.Resources.Main_UpdatePrinterStatus_LogMsg__6)
             End If
 
-            Dim s As String = String.Format(
+            lblPrinterStatus.Text = String.Format(
                 My.Resources.Main_UpdatePrinterStatus_LogMsg_Text__11,
                 If(conn, My.Resources.Connection_OK, My.Resources.Not_Connected)
             )
-
-            lblPrinterStatus.Text = s
             lblPrinterStatus.ForeColor = If(conn, System.Drawing.Color.Black, System.Drawing.Color.White)
             lblPrinterStatus.BackColor = If(conn, System.Drawing.Color.LimeGreen, System.Drawing.Color.Red)
         Catch ex As Exception

@@ -28,8 +28,7 @@ Partial Public Class FrmMain
             If Me.InvokeRequired = True Then
                 ' BeginInvoke queues this same handler on the UI thread without waiting for it.
                 ' The call then re-enters and takes the Else branch.
-                Dim d As New CoreClientControl.ConnectionStatusChangedDelegate(AddressOf OnConnectionStatusChanged)
-                Me.BeginInvoke(d, New Object() {sender, connected})
+                Me.BeginInvoke(New CoreClientControl.ConnectionStatusChangedDelegate(AddressOf OnConnectionStatusChanged), New Object() {sender, connected})
             Else
                 AppLogger.LogMsg(LogLevel.DEBUG, "Connection Status Changed to {0}", connected.ToString)
 
@@ -123,15 +122,15 @@ Partial Public Class FrmMain
                     ' shown. The date search clears the tree in that case.
                     If Not rr.IsError AndAlso rr.UnitMasterList IsNot Nothing Then
                         If rr.UnitMasterList.Count > 0 Then
-                            Dim OutputTickets As New List(Of String)
+                            Dim InboundTickets As New List(Of String)
                             Dim UnitMasters As New List(Of RenleTro.Velvalin.Core.UnitMaster)
                             For Each item As RenleTro.Velvalin.Core.UnitMaster In rr.UnitMasterList
                                 ' A row whose input equals its output is dropped when that ticket
                                 ' is already in the list; other rows are always kept. Only inbound
                                 ' tickets are recorded, so the first such row for a ticket
                                 ' survives.
-                                If Not (item.InboundUnit = item.OutboundUnit AndAlso OutputTickets.Contains(item.InboundUnit)) Then
-                                    OutputTickets.Add(item.InboundUnit)
+                                If Not (item.InboundUnit = item.OutboundUnit AndAlso InboundTickets.Contains(item.InboundUnit)) Then
+                                    InboundTickets.Add(item.InboundUnit)
                                     UnitMasters.Add(item)
                                 End If
                             Next
@@ -155,13 +154,13 @@ Partial Public Class FrmMain
                 Dim rr As CoreUnitMasterResponse : _coreClient.UnitMaster_GetByDateRange(tmpStartDate, tmpEndDate, rr)
                 If Not rr.IsError AndAlso rr.UnitMasterList IsNot Nothing Then
                     If rr.UnitMasterList.Count > 0 Then
-                        Dim OutputTickets As New List(Of String)
+                        Dim InboundTickets As New List(Of String)
                         Dim UnitMasters As New List(Of RenleTro.Velvalin.Core.UnitMaster)
                         For Each item As RenleTro.Velvalin.Core.UnitMaster In rr.UnitMasterList
                             ' Same rule as the ticket search: a repeated row whose input equals
                             ' its output is dropped.
-                            If Not (item.InboundUnit = item.OutboundUnit AndAlso OutputTickets.Contains(item.InboundUnit)) Then
-                                OutputTickets.Add(item.InboundUnit)
+                            If Not (item.InboundUnit = item.OutboundUnit AndAlso InboundTickets.Contains(item.InboundUnit)) Then
+                                InboundTickets.Add(item.InboundUnit)
                                 UnitMasters.Add(item)
                             End If
                         Next
@@ -207,10 +206,8 @@ Partial Public Class FrmMain
 
                 If ar.IsError = False AndAlso ar.TicketResponse IsNot Nothing Then
                     Using itemform As New FrmTicket(Me, ar.TicketResponse, True, True, True, Nothing, False)
-                        Dim dialogResult As DialogResult = itemform.ShowDialog
-                        If dialogResult = Windows.Forms.DialogResult.OK Then
-                            Dim template As String = BuildVelvalinLabel(ar.TicketResponse)
-                            _printerControl.SendLabelFormat(template)
+                        If itemform.ShowDialog = Windows.Forms.DialogResult.OK Then
+                            _printerControl.SendLabelFormat(BuildVelvalinLabel(ar.TicketResponse))
                         End If
                     End Using
                 Else
@@ -223,10 +220,8 @@ Partial Public Class FrmMain
 
                     If ar.IsError = False AndAlso ar.TicketResponse IsNot Nothing Then
                         Using itemform As New FrmTicket(Me, ar.TicketResponse, True, True, True, Nothing, False)
-                            Dim dialogResult As DialogResult = itemform.ShowDialog
-                            If dialogResult = Windows.Forms.DialogResult.OK Then
-                                Dim template As String = BuildVelvalinLabel(ar.TicketResponse)
-                                _printerControl.SendLabelFormat(template)
+                            If itemform.ShowDialog = Windows.Forms.DialogResult.OK Then
+                                _printerControl.SendLabelFormat(BuildVelvalinLabel(ar.TicketResponse))
                             End If
                         End Using
                     Else
@@ -269,11 +264,11 @@ Partial Public Class FrmMain
             AppLogger.LogMsg(LogLevel.ERR, "Error building relationship tree: {0}", ex.Message & vbCrLf & ex.ToString)
         End Try
     End Sub
-    Private Sub AddChildRelations(parentNode As TreeNode, outputUnits As Long, tickets As Dictionary(Of Long, List(Of RenleTro.Velvalin.Core.UnitMaster)), seen As HashSet(Of Long))
+    Private Sub AddChildRelations(parentNode As TreeNode, parentTicket As Long, tickets As Dictionary(Of Long, List(Of RenleTro.Velvalin.Core.UnitMaster)), seen As HashSet(Of Long))
         Try
-            ' Look up child unit masters that use 'outputUnits' as their input.
-            If tickets.ContainsKey(outputUnits) Then
-                For Each outputUnit As RenleTro.Velvalin.Core.UnitMaster In tickets(outputUnits)
+            ' Look up child unit masters that use 'parentTicket' as their input.
+            If tickets.ContainsKey(parentTicket) Then
+                For Each outputUnit As RenleTro.Velvalin.Core.UnitMaster In tickets(parentTicket)
                     Dim inboundUnit As String = outputUnit.InboundUnit
                     Dim outboundUnit As String = outputUnit.OutboundUnit
 

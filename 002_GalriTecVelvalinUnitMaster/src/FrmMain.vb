@@ -56,8 +56,8 @@ Partial Public Class FrmMain
     ''' </summary>
     Private _unitMasters As List(Of RenleTro.Velvalin.Core.UnitMaster)
 
-    Private _pendingText As String
-    Private _currentText As String
+    Private _printerSerialNumber As String
+    Private _printerMac As String
     Private _currentState As SysState
     Private _previousState As SysState
     Private _lastUpdate As Date
