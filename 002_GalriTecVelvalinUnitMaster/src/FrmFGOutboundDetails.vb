@@ -14,10 +14,10 @@ Public Class FrmFGOutboundDetails
         For Each fg In FGData
             dgvInputs.Rows.Add(fg.Length, fg.Pieces, fg.LF)
         Next
-        AddHandler dgvInputs.CellValidating, AddressOf dgvActions_CellValidating
+        AddHandler dgvInputs.CellValidating, AddressOf dgvInputs_CellValidating
     End Sub
 
-    Private Sub dgvActions_CellEndEdit(sender As Object, e As DataGridViewCellEventArgs) Handles dgvInputs.CellValueChanged
+    Private Sub dgvInputs_CellValueChanged(sender As Object, e As DataGridViewCellEventArgs) Handles dgvInputs.CellValueChanged
         Try
             For Each row As DataGridViewRow In dgvInputs.Rows.Cast(Of DataGridViewRow).ToList()
                 If row.Cells(0).Value <> "" And row.Cells(1).Value <> "" Then
@@ -33,7 +33,7 @@ Public Class FrmFGOutboundDetails
         End Try
     End Sub
 
-    Private Sub dgvActions_CellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs)
+    Private Sub dgvInputs_CellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs)
         Dim value As Int32
 
         If e.ColumnIndex = 0 Or e.ColumnIndex = 1 Then
@@ -75,11 +75,11 @@ Public Class FrmFGOutboundDetails
             ' Rows with a blank length, including the grid's empty new row, are left out. In VB an
             ' unset cell compares equal to "".
             If row.Cells(0).Value <> "" Then
-                Dim temp As New VelvalinFGDetails
-                temp.Length = row.Cells(0).Value
-                temp.Pieces = row.Cells(1).Value
-                temp.LF = row.Cells(2).Value
-                FGData.Add(temp)
+                Dim detail As New VelvalinFGDetails
+                detail.Length = row.Cells(0).Value
+                detail.Pieces = row.Cells(1).Value
+                detail.LF = row.Cells(2).Value
+                FGData.Add(detail)
             End If
         Next
 
@@ -88,7 +88,7 @@ Public Class FrmFGOutboundDetails
             Exit Sub
         Else
             ' Detached before closing so cell validation cannot cancel the close.
-            RemoveHandler dgvInputs.CellValidating, AddressOf dgvActions_CellValidating
+            RemoveHandler dgvInputs.CellValidating, AddressOf dgvInputs_CellValidating
             Me.DialogResult = DialogResult.OK
             Me.Close()
         End If

@@ -308,6 +308,6 @@ Public Class FrmOptions
     ''' </summary>
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="EventArgs"/> instance containing the event data.</param>
-    Private Sub main_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub FrmOptions_Load(sender As Object, e As EventArgs) Handles Me.Load
     End Sub
 End Class

@@ -10,7 +10,7 @@ Imports RenleTro.Windows.Forms
 Public Class FrmOutboundCreate
     Private mMachineCenter As MachineCenter
     Private xFrm As FrmMain
-    Private mUnitMaster As ProductionRunMaster
+    Private mProductionRun As ProductionRunMaster
     Private mFGItemCode As List(Of FGItemCode)
     Private isSameAsPro As Boolean
 
@@ -22,7 +22,7 @@ Public Class FrmOutboundCreate
         InitializeComponent()
         xFrm = frm
         mMachineCenter = MachineCenter
-        mUnitMaster = ProductionRun
+        mProductionRun = ProductionRun
         mFGItemCode = If(FGItemCodes, New List(Of FGItemCode))
         lblMachineCenter.Text = MachineCenter.MachineCenter
         FrmFGOutboundDetails.FGData = New List(Of VelvalinFGDetails)
@@ -42,13 +42,13 @@ Public Class FrmOutboundCreate
     Private Sub InitializeInputs()
         Dim combo As DataGridViewComboBoxCell
 
-        For Each xCell As DataGridViewRow In dgvInputs.Rows
-            If xCell.Cells(0).Value Is Nothing Then Continue For
-            Select Case xCell.Cells(0).Value.ToString.Trim
+        For Each xRow As DataGridViewRow In dgvInputs.Rows
+            If xRow.Cells(0).Value Is Nothing Then Continue For
+            Select Case xRow.Cells(0).Value.ToString.Trim
                 Case "Finished Goods?", "Priority?", "Box Height", "Edge Prep", "Knife Cuts/FIL", "Input Type:"
                     combo = New DataGridViewComboBoxCell
                     combo.FlatStyle = FlatStyle.Flat
-                    Select Case xCell.Cells(0).Value.ToString.Trim
+                    Select Case xRow.Cells(0).Value.ToString.Trim
                         Case "Finished Goods?"
                             ' Cut-Off, Rough Mill i and High Speed centers get no combo here.
                             ' Continue For leaves that row's text cell in place.
@@ -84,11 +84,11 @@ Public Class FrmOutboundCreate
                             combo.Items.AddRange({"No", "Yes", "Panel", "Solid"})
                     End Select
 
-                    If xCell.Cells(0).Value.ToString.Trim <> "Finished Goods?" Then
-                        xCell.Cells(1) = combo
+                    If xRow.Cells(0).Value.ToString.Trim <> "Finished Goods?" Then
+                        xRow.Cells(1) = combo
                     Else
                         If mMachineCenter.MachineCenter <> "Cut-Off Saw Solid" AndAlso mMachineCenter.MachineCenter <> "Cut-Off Saw Panel" Then
-                            xCell.Cells(1) = combo
+                            xRow.Cells(1) = combo
                         End If
                     End If
                 Case Else
@@ -114,16 +114,16 @@ Public Class FrmOutboundCreate
         Try
             Dim mLFValue As Double
             Dim mPCValue As Double
-            Dim inputLF As Double
+            Dim mBFValue As Double
             Dim mAvgLengthValue As Double
             Dim mThicknessValue As Double
             If dgvInputs.Rows.Count > 0 Then
-                For Each xCell As DataGridViewRow In dgvInputs.Rows
-                    If TypeOf xCell.Cells(1) Is DataGridViewComboBoxCell Then
-                        Dim combo As DataGridViewComboBoxCell = DirectCast(xCell.Cells(1), DataGridViewComboBoxCell)
+                For Each xRow As DataGridViewRow In dgvInputs.Rows
+                    If TypeOf xRow.Cells(1) Is DataGridViewComboBoxCell Then
+                        Dim combo As DataGridViewComboBoxCell = DirectCast(xRow.Cells(1), DataGridViewComboBoxCell)
                         Dim selectedVal As String = If(combo.Value IsNot Nothing, combo.Value.ToString(), "")
 
-                        Select Case xCell.Cells(0).Value.ToString.Trim
+                        Select Case xRow.Cells(0).Value.ToString.Trim
                             Case "Finished Goods?"
                                 xFrm.mThickness = selectedVal
                             Case "Priority?"
@@ -140,32 +140,32 @@ Public Class FrmOutboundCreate
                     Else
                         ' Rows with an empty label or value are skipped, so the matching xFrm
                         ' field keeps its earlier value.
-                        If xCell.Cells(0).Value Is Nothing OrElse xCell.Cells(1).Value Is Nothing Then Continue For
-                        Select Case xCell.Cells(0).Value.ToString.Trim
+                        If xRow.Cells(0).Value Is Nothing OrElse xRow.Cells(1).Value Is Nothing Then Continue For
+                        Select Case xRow.Cells(0).Value.ToString.Trim
                             Case "Common Length"
-                                xFrm.mAvgLength = xCell.Cells(1).Value.ToString.Trim
+                                xFrm.mAvgLength = xRow.Cells(1).Value.ToString.Trim
                             Case "PCs"
-                                xFrm.mPieces = xCell.Cells(1).Value.ToString.Trim
+                                xFrm.mPieces = xRow.Cells(1).Value.ToString.Trim
                             Case "LF"
-                                xFrm.mLF = xCell.Cells(1).Value.ToString.Trim
+                                xFrm.mLF = xRow.Cells(1).Value.ToString.Trim
                             Case "BDFT"
-                                xFrm.mBF = xCell.Cells(1).Value.ToString.Trim
+                                xFrm.mBF = xRow.Cells(1).Value.ToString.Trim
                             Case "Thickness"
-                                xFrm.mCap = xCell.Cells(1).Value.ToString.Trim
+                                xFrm.mCap = xRow.Cells(1).Value.ToString.Trim
                             Case "Fill Width"
-                                xFrm.mFill = xCell.Cells(1).Value.ToString.Trim
+                                xFrm.mFill = xRow.Cells(1).Value.ToString.Trim
                             Case "Width"
-                                xFrm.mWidth = xCell.Cells(1).Value.ToString.Trim
+                                xFrm.mWidth = xRow.Cells(1).Value.ToString.Trim
                             Case "Vendor"
-                                xFrm.mVendor = xCell.Cells(1).Value.ToString.Trim
+                                xFrm.mVendor = xRow.Cells(1).Value.ToString.Trim
                             Case "Work Center"
-                                xFrm.mWorkCenter = xCell.Cells(1).Value.ToString.Trim
+                                xFrm.mWorkCenter = xRow.Cells(1).Value.ToString.Trim
                             Case "Counted By"
-                                xFrm.mCountedBy = xCell.Cells(1).Value.ToString.Trim
+                                xFrm.mCountedBy = xRow.Cells(1).Value.ToString.Trim
                             Case "Finished Goods?"
-                                xFrm.mThickness = xCell.Cells(1).Value.ToString.Trim
+                                xFrm.mThickness = xRow.Cells(1).Value.ToString.Trim
                             Case "Lengths"
-                                xFrm.mLengths = xCell.Cells(1).Value.ToString.Trim
+                                xFrm.mLengths = xRow.Cells(1).Value.ToString.Trim
                         End Select
                     End If
                 Next
@@ -198,7 +198,7 @@ Public Class FrmOutboundCreate
                 ' BF, width 4, thickness 2 gives 100*12/8 = 150 LF. In this branch the BF text is
                 ' passed on as the BF value unchanged.
                 mLFValue = Math.Floor(CDbl(xFrm.mBF) * 12 / (mWidthValue * mThicknessValue))
-                inputLF = xFrm.mBF
+                mBFValue = xFrm.mBF
             ElseIf mMachineCenter.MachineCenter = "Cut-Off Saw" Or
                 mMachineCenter.MachineCenter = "Double End Trimmer" Or
                 mMachineCenter.MachineCenter = "Ultra Sander" Or
@@ -218,12 +218,12 @@ Public Class FrmOutboundCreate
                 ' thickness over 12, rounded up. Example: 10 pcs of 7.3 gives 73 LF, and with
                 ' width 4 and thickness 1.5 it gives 73*4*1.5/12 = 36.5, so 37 BF.
                 mLFValue = Math.Ceiling(mPCValue * mAvgLengthValue)
-                inputLF = Math.Ceiling((mLFValue * mWidthValue * mThicknessValue) / 12)
+                mBFValue = Math.Ceiling((mLFValue * mWidthValue * mThicknessValue) / 12)
             Else
                 Double.TryParse(xFrm.mAvgLength, mAvgLengthValue)
                 ' The entered LF is used as is. CDbl throws on empty or non-numeric LF. Example:
                 ' LF 100, width 4, thickness 1 gives 400/12 = 33.3, rounded up to 34 BF.
-                inputLF = Math.Ceiling((CDbl(xFrm.mLF) * mWidthValue) * mThicknessValue / 12)
+                mBFValue = Math.Ceiling((CDbl(xFrm.mLF) * mWidthValue) * mThicknessValue / 12)
             End If
 
             Dim mLenValue As Integer
@@ -231,7 +231,7 @@ Public Class FrmOutboundCreate
             Int32.TryParse(xFrm.mInput, mLenValue)
 
             Dim chosenUnit As New RenleTro.Velvalin.Core.UnitMaster
-            chosenUnit.ProdRun = mUnitMaster.ProdRun
+            chosenUnit.ProdRun = mProductionRun.ProdRun
             chosenUnit.InboundUnit = 0
             chosenUnit.OutboundUnit = 0
             chosenUnit.UMCost = mLenValue
@@ -283,7 +283,7 @@ Public Class FrmOutboundCreate
             mVelvalinLabel.Cap = xFrm.mCap
             mVelvalinLabel.Fill = xFrm.mFill
             mVelvalinLabel.NumOfFill = xFrm.mNumOfFill
-            mVelvalinLabel.BF = inputLF.ToString
+            mVelvalinLabel.BF = mBFValue.ToString
 
             ' mPCValue is only filled in the length-based branch. Elsewhere the entered pieces
             ' text is copied for the listed centers, or left empty.
@@ -303,7 +303,7 @@ Public Class FrmOutboundCreate
             mVelvalinLabel.WorkCenter = xFrm.mWorkCenter.Replace(" ", "")
             mVelvalinLabel.CountedBy = xFrm.mCountedBy.Replace(" ", "")
             mVelvalinLabel.DateField = Date.Now.ToString("yyyyMMdd")
-            mVelvalinLabel.ProductSize = xFrm.mThickness.Replace(" ", "") & "X" & xFrm.mWidth.ToString.Replace(" ", "")
+            mVelvalinLabel.ProductSize = xFrm.mThickness.Replace(" ", "") & "X" & xFrm.mWidth.Replace(" ", "")
             mVelvalinLabel.FGDetails = FrmFGOutboundDetails.FGData
 
             ' When FG details exist, their piece and LF sums must equal the label's PC and LF
@@ -461,8 +461,7 @@ Public Class FrmOutboundCreate
         Try
             Dim cell = dgvInputs.Rows(e.RowIndex).Cells(e.ColumnIndex)
             If cell.Value IsNot Nothing Then
-                Dim unitInput As String = cell.Value.ToString.Replace(" ", "")
-                cell.Value = unitInput
+                cell.Value = cell.Value.ToString.Replace(" ", "")
             End If
         Catch ex As Exception
 
@@ -508,8 +507,8 @@ Public Class FrmOutboundCreate
             chkFIL.Checked = False
             chkFIL.Enabled = False
 
-            For Each xCell As DataGridViewRow In dgvInputs.Rows
-                Select Case xCell.Cells(0).Value.ToString.Trim
+            For Each xRow As DataGridViewRow In dgvInputs.Rows
+                Select Case xRow.Cells(0).Value.ToString.Trim
                     Case "Edge Prep"
                         Dim combo As DataGridViewComboBoxCell
                         combo = New DataGridViewComboBoxCell
@@ -520,9 +519,9 @@ Public Class FrmOutboundCreate
                             combo.Items.Add(fgItem.ItemCode)
                         Next
 
-                        xCell.Cells(1) = combo
+                        xRow.Cells(1) = combo
 
-                        Dim dgvCombo As DataGridViewComboBoxCell = DirectCast(xCell.Cells(1), DataGridViewComboBoxCell)
+                        Dim dgvCombo As DataGridViewComboBoxCell = DirectCast(xRow.Cells(1), DataGridViewComboBoxCell)
 
                         ' Set default value if it's empty or null
                         If dgvCombo.Value Is Nothing OrElse String.IsNullOrWhiteSpace(dgvCombo.Value.ToString()) Then
@@ -536,16 +535,16 @@ Public Class FrmOutboundCreate
             btnEditFGData.Visible = False
             chkEdgePrep.Enabled = True
             chkFIL.Enabled = True
-            For Each xCell As DataGridViewRow In dgvInputs.Rows
-                Select Case xCell.Cells(0).Value.ToString.Trim
+            For Each xRow As DataGridViewRow In dgvInputs.Rows
+                Select Case xRow.Cells(0).Value.ToString.Trim
                     Case "Edge Prep"
                         Dim combo As DataGridViewComboBoxCell
                         combo = New DataGridViewComboBoxCell
                         Dim itemCodes As String() = mMachineCenter.ItemCodes.Split(",")
                         combo.Items.AddRange(itemCodes)
-                        xCell.Cells(1) = combo
+                        xRow.Cells(1) = combo
 
-                        Dim dgvCombo As DataGridViewComboBoxCell = DirectCast(xCell.Cells(1), DataGridViewComboBoxCell)
+                        Dim dgvCombo As DataGridViewComboBoxCell = DirectCast(xRow.Cells(1), DataGridViewComboBoxCell)
 
                         ' Set default value if it's empty or null
                         If dgvCombo.Value Is Nothing OrElse String.IsNullOrWhiteSpace(dgvCombo.Value.ToString()) Then
@@ -573,9 +572,7 @@ Public Class FrmOutboundCreate
 
                 For Each xRow As DataGridViewRow In dgvInputs.Rows.Cast(Of DataGridViewRow).ToList()
                     If xRow.Cells(0).Value IsNot Nothing AndAlso xRow.Cells(1).Value IsNot Nothing Then
-                        Dim FieldName As String = xRow.Cells(0).Value.ToString.Trim
-
-                        Select Case FieldName
+                        Select Case xRow.Cells(0).Value.ToString.Trim
                             Case "PCs"
                                 xRow.Cells(1).Value = totalPCs
                             Case "LF"

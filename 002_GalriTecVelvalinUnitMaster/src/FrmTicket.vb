@@ -45,7 +45,7 @@ Public Class FrmTicket
         End If
     End Sub
 
-    Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button1.Click
+    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles Button1.Click
         ' Button1 has more than one role, chosen by its caption. Only "Exit" or "Done" closes the
         ' form with OK. Any other caption opens the length-details form for this label.
         If Button1.Text = "Exit" Or Button1.Text = "Done" Then
@@ -221,8 +221,7 @@ Public Class FrmTicket
         If Not c.Value Is Nothing Then
             ' Removes the " Pcs" suffix so the editor holds only the number, for example "24 Pcs"
             ' becomes "24". The suffix is not added back after editing.
-            Dim s = c.Value.ToString.Replace(" Pcs", "")
-            c.Value = s
+            c.Value = c.Value.ToString.Replace(" Pcs", "")
         End If
     End Sub
 
