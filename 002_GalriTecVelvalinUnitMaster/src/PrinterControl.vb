@@ -431,7 +431,7 @@ Public Class ZebraConfig
     Private mIPAddress As String = Nothing
     Private mComPort As String = Nothing
     Private mBaudrate As Integer = 9600
-    Private mDarkness As Integer = 3
+    Private mPrintSpeed As Integer = 3
     Private mTopMargin As Integer = 0
     Private mReverse As Char = "N"c
 
@@ -453,7 +453,7 @@ Public Class ZebraConfig
             mReverse = "N"c
         End If
         If (IsValidPrintSpeed(PrintSpeed)) Then
-            mDarkness = PrintSpeed
+            mPrintSpeed = PrintSpeed
         End If
     End Sub
 
@@ -532,7 +532,7 @@ Public Class ZebraConfig
 
     Public ReadOnly Property ReaderSetupCommand As String
         Get
-            Return String.Format(CONFIG_CMD_TEMPLATE, mReverse, mDarkness)
+            Return String.Format(CONFIG_CMD_TEMPLATE, mReverse, mPrintSpeed)
         End Get
     End Property
 

@@ -51,7 +51,7 @@ Public Class ZebraComm
     ''' A link counts as valid only when the device answers the host identification request within
     ''' 1000 ms. Otherwise the link is dropped so IsConnected stays false.
     ''' </summary>
-    Private Function IsHererCommPort() As Boolean
+    Private Function ValidateCommPort() As Boolean
         Dim HostId As String = Nothing
         If fConn.IsConnected Then
             fValidCommPort = GetHostId(HostId)
@@ -74,7 +74,7 @@ Public Class ZebraComm
         If Not Connector.IsConnected Then
             Call Connector.Connect()
         End If
-        IsHererCommPort()
+        ValidateCommPort()
     End Sub
 
     Public Function ConnectEthernet(IPAddress As String, Optional Port As Integer = ZEBRA_ETHERNET_PORT) As Boolean
@@ -118,7 +118,7 @@ Public Class ZebraComm
     Public Function GetDeviceUniqueId() As String
         ' Serializing an empty DeviceIdResponse sends {"device.unique_id":null}, which asks the
         ' device for that value.
-        Dim reply2 As String = SendJSONSGD(JsonConvert.SerializeObject(New DeviceIdResponse).ToString)
+        Dim reply2 As String = SendJSONSGD(JsonConvert.SerializeObject(New DeviceIdResponse))
         If String.IsNullOrEmpty(reply2) Then
             Return Nothing
         End If
@@ -129,7 +129,7 @@ Public Class ZebraComm
 
     Public Function RFIDLogEnable() As Boolean
 
-        Dim reply2 As String = SendJSONSGD(JsonConvert.SerializeObject(New RfidLogEnabledRequest(True)).ToString)
+        Dim reply2 As String = SendJSONSGD(JsonConvert.SerializeObject(New RfidLogEnabledRequest(True)))
         If String.IsNullOrEmpty(reply2) Then
             Return False
         End If
@@ -159,7 +159,6 @@ Public Class ZebraComm
         ' the one before it arrived. Missing lines become empty, so a single reply "A" yields "A"
         ' followed by two empty lines.
         Dim status1, status2, status3 As String
-        Dim Ret As Boolean
 
         HostStatus = Nothing
         status1 = Nothing
@@ -188,8 +187,7 @@ Public Class ZebraComm
             HostStatus = status1 & vbCrLf & status2 & vbCrLf & status3
         End If
 
-        Ret = Not String.IsNullOrEmpty(HostStatus)
-        Return Ret
+        Return Not String.IsNullOrEmpty(HostStatus)
 
     End Function
 
@@ -458,7 +456,7 @@ Public Class ZebraComm
             Dim bt As Byte() = TryCast(state, Byte())
             If Not bt Is Nothing Then
                 Try
-                    Dim diskfile As String = "c:\temp\"
+                    Dim logFolder As String = "c:\temp\"
                     Dim logfile As String = "RfidRxLog.txt"
 
                     Dim dt As DateTime = DateTime.Now
@@ -467,7 +465,7 @@ Public Class ZebraComm
                     Dim filename As String = logfile & " " & dt.ToString("yyyy-MM-dd") & ".txt"
 
                     Dim text As String = ""
-                    Dim axey As String = ""
+                    Dim hexColumn As String = ""
                     Dim chars As String = ""
 
                     text &= "Logged on " & dt.ToString("MMMM d yyyy 'at' h:mm:ss tt") & vbCrLf & vbCrLf
@@ -478,28 +476,28 @@ Public Class ZebraComm
                         ' 48 characters (16 x 3) so its text column lines up; 20 bytes give one
                         ' full line and one line of 4.
                         If ((i Mod 16) = 0) And (i <> 0) Then
-                            text &= axey & "| " & chars & vbCrLf
-                            axey = ""
+                            text &= hexColumn & "| " & chars & vbCrLf
+                            hexColumn = ""
                             chars = ""
                         End If
                         Dim b As Byte = bt(i)
-                        axey &= (b.ToString("X2")) & " "
+                        hexColumn &= (b.ToString("X2")) & " "
                         If (&H20 <= b) And (b <= &H7E) Then
                             chars &= Chr(b)
                         Else
                             chars &= "."
                         End If
                     Next
-                    axey = axey.PadRight(48, " "c)
-                    text &= axey & "| " & chars & vbCrLf
+                    hexColumn = hexColumn.PadRight(48, " "c)
+                    text &= hexColumn & "| " & chars & vbCrLf
 
-                    If Not diskfile.EndsWith("\") Then diskfile &= "\"
-                    If Not Directory.Exists(diskfile) Then Directory.CreateDirectory(diskfile)
+                    If Not logFolder.EndsWith("\") Then logFolder &= "\"
+                    If Not Directory.Exists(logFolder) Then Directory.CreateDirectory(logFolder)
                     ' A Static local is shared by all calls on this logger, so appends from queued
                     ' writes do not interleave.
                     Static fileLock As New Object
                     SyncLock fileLock
-                        File.AppendAllText(diskfile & filename, text)
+                        File.AppendAllText(logFolder & filename, text)
                     End SyncLock
                 Catch ex As Exception
                     AppLogger.LogMsg(LogLevel.WARNING, "RFID RxHistoryLogger Exception: " & ex.Message)
