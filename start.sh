@@ -21,4 +21,4 @@ if [ -z "${DISPLAY:-}" ]; then
   echo "No display: UnitMaster runs on Xvfb $DISPLAY (screenshot: import -display :90 -window root shot.png)"
 fi
 for i in $(seq 50); do grep -q listening core.log 2>/dev/null && grep -q listening printer.log 2>/dev/null && break; sleep 0.2; done
-mono 002_GalriTecVelvalinUnitMaster/src/bin/Debug/net48/UnitMaster.exe
+mono GalriTec.Velvalin.UnitMaster/src/bin/Debug/net48/UnitMaster.exe
