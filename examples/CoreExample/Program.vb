@@ -1,4 +1,4 @@
-' Example for the Core library (RenleTro.Velvalin.Core) against the Core server stand-in (stubs/CoreService),
+' Example for the Core library against the Core server stand-in (stubs/CoreService),
 ' endpoints from App.config (127.0.0.1:8731). A management client (CoreUIClientControl) lists the
 ' stations and service statuses and prints the events it is called back with; a station client
 ' (CoreClientControl, serial "UM01") authenticates, asks the highest Out label number, stores the next

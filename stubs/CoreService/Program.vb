@@ -1,4 +1,4 @@
-' Stand-in for the Velvalin Core server, the WCF service behind the Core library's CoreClient (station
+' Stand-in for the Velvalin Core server, the WCF service behind Core's CoreClient (station
 ' contract ICoreService) and CoreUIClient (management contract ICoreUIService). It hosts both over
 ' net.tcp with security None: net.tcp://127.0.0.1:PORT/Core and net.tcp://127.0.0.1:PORT/CoreUI.
 ' Stations, machine centers, FG item codes, units, tickets, production runs and table-master rows
