@@ -60,7 +60,7 @@ Public Class FrmFGOutboundDetails
             ' Blank lengths are never reported as duplicates, so several empty rows do not block
             ' submission.
             If values.Contains(row.Cells(0).Value) AndAlso row.Cells(0).Value <> "" Then
-                BigMessageBox.Show("Duplicate values identified. Please revise selection.", "Inventory - Production Output", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                BigMessageBox.Show("Duplicate values identified. Please revise selection.", "Inventory - Production Output", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, 0)
                 Exit Sub
             Else
                 values.Add(row.Cells(0).Value)
@@ -84,7 +84,7 @@ Public Class FrmFGOutboundDetails
         Next
 
         If FGData.Count = 0 Then
-            BigMessageBox.Show("Cannot proceed with 0 entries for production.", "Inventory - Production Output", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+            BigMessageBox.Show("Cannot proceed with 0 entries for production.", "Inventory - Production Output", MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1, 0)
             Exit Sub
         Else
             ' Detached before closing so cell validation cannot cancel the close.

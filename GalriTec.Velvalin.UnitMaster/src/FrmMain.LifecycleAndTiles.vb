@@ -244,17 +244,17 @@ Partial Public Class FrmMain
                 .ItemSize = TileItemSize.Medium
             }
 
-            Dim tileItemElement As New TileItemElement() With {
+            Dim titleElement As New TileItemElement() With {
                 .Text = title,
                 .TextAlignment = TileItemContentAlignment.TopCenter
             }
 
-            Dim tileItemElement2 As New TileItemElement() With {
+            Dim descriptionElement As New TileItemElement() With {
                 .Text = description,
                 .TextAlignment = TileItemContentAlignment.MiddleCenter
             }
-            tileItem.Elements.Add(tileItemElement)
-            tileItem.Elements.Add(tileItemElement2)
+            tileItem.Elements.Add(titleElement)
+            tileItem.Elements.Add(descriptionElement)
             tileItem.AppearanceItem.Normal.Font = New Font("Verdana", 11, FontStyle.Regular)
 
             ' Add tiles to the inbound tile group
@@ -281,33 +281,33 @@ Partial Public Class FrmMain
                     ' gives 120.
                     clickedTile.Elements(1).Text = description + " " + mMachineCenter.InputQuantityUnit
                 Else
-                    Dim tileItemElement2 As New TileItemElement() With {
+                    Dim descriptionElement As New TileItemElement() With {
                         .Text = description + " " + mMachineCenter.InputQuantityUnit,
                         .TextAlignment = TileItemContentAlignment.MiddleCenter
                     }
 
                     ' Add tiles to the inbound tile group
-                    clickedTile.Elements.Add(tileItemElement2)
+                    clickedTile.Elements.Add(descriptionElement)
                 End If
             Else
                 For Each tile As TileItem In tgInbound.Items
-                    Dim num As String = tile.Elements(0).Text
+                    Dim tileTitle As String = tile.Elements(0).Text
 
                     ' Match the scanned inbound unit with the inbound tiles
-                    If num.TrimStart("0"c) = title Or num = title Then
+                    If tileTitle.TrimStart("0"c) = title Or tileTitle = title Then
 
                         ' Update the matching inbound tile with outbound units info
                         If tile.Elements.Count > 1 Then
                             tile.Elements(1).Text = description + " " + mMachineCenter.InputQuantityUnit
                         Else
                             ' Create new tile
-                            Dim tileItemElement2 As New TileItemElement() With {
+                            Dim descriptionElement As New TileItemElement() With {
                                 .Text = description + " " + mMachineCenter.InputQuantityUnit,
                                 .TextAlignment = TileItemContentAlignment.MiddleCenter
                             }
 
                             ' Add tiles to the inbound tile group
-                            tile.Elements.Add(tileItemElement2)
+                            tile.Elements.Add(descriptionElement)
 
                         End If
                         Exit For
@@ -329,18 +329,17 @@ Partial Public Class FrmMain
 
         Try
             If clickedTile IsNot Nothing Then
-                ' Update the clicked inbound tile with outbound units info
+                ' Update the clicked outbound tile's description
                 If clickedTile.Elements.Count > 1 Then
                     clickedTile.Elements(1).Text = description
                 Else
-                    ' Create new tile
-                    Dim tileItemElement2 As New TileItemElement() With {
+                    ' Add the missing description element
+                    Dim descriptionElement As New TileItemElement() With {
                         .Text = description,
                         .TextAlignment = TileItemContentAlignment.MiddleCenter
                     }
 
-                    ' Add tiles to the inbound tile group
-                    clickedTile.Elements.Add(tileItemElement2)
+                    clickedTile.Elements.Add(descriptionElement)
 
                 End If
             Else

@@ -399,7 +399,7 @@ Partial Public Class FrmMain
             ' dropped.
             If Not IsFiveOrSixDigitNumber(Ticket) Then
                 ' The four vbCrLf arguments fill line-break placeholders in the resource text.
-                BigMessageBox.Show(String.Format(My.Resources.Main_ProcessTicket_BigMessageBox_Text__2, vbCrLf, vbCrLf, vbCrLf, vbCrLf), My.Resources.Exclamation, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                BigMessageBox.Show(String.Format(My.Resources.Main_ProcessTicket_BigMessageBox_Text__2, vbCrLf, vbCrLf, vbCrLf, vbCrLf), My.Resources.Exclamation, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 0)
                 Return
             End If
 
@@ -419,7 +419,7 @@ Partial Public Class FrmMain
                         IsSameTicket = True
                         ' The loop does not exit on a match, so this message appears once for
                         ' every matching unit.
-                        BigMessageBox.Show(My.Resources.Main_ProcessTicket_BigMessageBox_Text__3, My.Resources.Exclamation, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                        BigMessageBox.Show(My.Resources.Main_ProcessTicket_BigMessageBox_Text__3, My.Resources.Exclamation, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 0)
                     End If
                 Next
                 ' Tickets are recorded only while processing. In any other state, a valid ticket

@@ -137,12 +137,12 @@ Partial Public Class FrmMain
                             BuildRelationshipTree(UnitMasters)
                         Else
                             treeUnitRelationships.Nodes.Clear()
-                            BigMessageBox.Show(String.Format("No Unit Masters Found.", vbCrLf, vbCrLf), vbNullString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                            BigMessageBox.Show(String.Format("No Unit Masters Found.", vbCrLf, vbCrLf), vbNullString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 0)
                         End If
                     End If
                 Else
                     treeUnitRelationships.Nodes.Clear()
-                    BigMessageBox.Show(String.Format("Invalid Ticket Number.", vbCrLf, vbCrLf), vbNullString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                    BigMessageBox.Show(String.Format("Invalid Ticket Number.", vbCrLf, vbCrLf), vbNullString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 0)
                 End If
 
             Else
@@ -172,7 +172,7 @@ Partial Public Class FrmMain
                         BuildRelationshipTree(UnitMasters)
                     Else
                         treeUnitRelationships.Nodes.Clear()
-                        BigMessageBox.Show(String.Format("No Unit Masters Found.", vbCrLf, vbCrLf), vbNullString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                        BigMessageBox.Show(String.Format("No Unit Masters Found.", vbCrLf, vbCrLf), vbNullString, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 0)
                     End If
                 Else
                     treeUnitRelationships.Nodes.Clear()
@@ -225,7 +225,7 @@ Partial Public Class FrmMain
                             End If
                         End Using
                     Else
-                        BigMessageBox.Show("Unable to get details for selected label: " & ticketNumber & vbCrLf & ar.ErrMsg, vbNullString, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                        BigMessageBox.Show("Unable to get details for selected label: " & ticketNumber & vbCrLf & ar.ErrMsg, vbNullString, MessageBoxButtons.OK, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, 0)
                     End If
                 End If
             End If
@@ -317,13 +317,13 @@ Partial Public Class FrmMain
             Next
 
             If Not inboundTile = True Then
-                BigMessageBox.Show(String.Format("You need to input two {0}s to initiate the production run. Please input another {0}.", mMachineCenter.InputQuantityUnit), "Input {0}", MessageBoxIcon.Exclamation, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                BigMessageBox.Show(String.Format("You need to input two {0}s to initiate the production run. Please input another {0}.", mMachineCenter.InputQuantityUnit), "Input {0}", MessageBoxIcon.Exclamation, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, 0)
                 Return
             End If
 
             ' The remaining amount must be positive before it can become an output.
             If Not (MaterialAmtLeft > 0) Then
-                BigMessageBox.Show(String.Format("There is not any {0} left to use as an additive. Please input another {0}", mMachineCenter.InputQuantityUnit), "Nothing To Use", MessageBoxIcon.Exclamation, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                BigMessageBox.Show(String.Format("There is not any {0} left to use as an additive. Please input another {0}", mMachineCenter.InputQuantityUnit), "Nothing To Use", MessageBoxIcon.Exclamation, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, 0)
                 Return
             End If
 
@@ -333,7 +333,7 @@ Partial Public Class FrmMain
             Dim ticket As VelvalinLabel = getInputTicket.TicketResponse
 
             If ticket Is Nothing Then
-                BigMessageBox.Show(String.Format("Error researching for label, {0}, failed!", InboundTxT), "Failed Ticket Lookup", MessageBoxIcon.Exclamation, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                BigMessageBox.Show(String.Format("Error researching for label, {0}, failed!", InboundTxT), "Failed Ticket Lookup", MessageBoxIcon.Exclamation, MessageBoxIcon.None, MessageBoxDefaultButton.Button1, 0)
                 Return
             End If
 

@@ -126,12 +126,12 @@ Public Class FrmOptions
                 editDBPassword = True
             Else
                 ' passwords didn't match
-                BigMessageBox.Show("New passwords do not match", "Security", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                BigMessageBox.Show("New passwords do not match", "Security", MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 0)
                 Exit Sub
             End If
         Else
             BigMessageBox.Show("The incorrect current password was entered.", "Security",
-                                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                                     MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 0)
             Exit Sub
         End If
 
@@ -200,7 +200,7 @@ Public Class FrmOptions
         ' printer address.
         If Not MValidator.IsControlValid(txtCoreEndpoint) Then
             BigMessageBox.Show("You must provide a core endpoint Name. Your UnitMaster may not operate properly unless this setting is configured.", "Missing Required Value",
-                                      MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                                      MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 0)
             tbcPanels.SelectedTab = tbcPanels.TabPages("tabGeneral")
             txtCoreEndpoint.Select()
             Return False
@@ -209,7 +209,7 @@ Public Class FrmOptions
 
         If Not MValidator.IsControlValid(txtPrinterIPAddress) Then
             BigMessageBox.Show("You must provide a valid printer IP Address. Your UnitMaster may not operate properly unless this setting is configured.", "Missing Required Value",
-                                      MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                                      MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 0)
             tbcPanels.SelectedTab = tbcPanels.TabPages("tabGeneral")
             txtPrinterIPAddress.Select()
             Return False
@@ -294,13 +294,13 @@ Public Class FrmOptions
                 pingResult = pingSender.Send(ipAddress.Trim(), 5000)
                 If pingResult.Status = IPStatus.Success Then
                     BigMessageBox.Show("Printer is Online and Accessible", "Ping Printer",
-                                          MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                                          MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1, 0)
                 Else
-                    BigMessageBox.Show("Printer IP Failed to respond to ping: " & pingResult.ToString(), "Ping Printer", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+                    BigMessageBox.Show("Printer IP Failed to respond to ping: " & pingResult.ToString(), "Ping Printer", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 0)
                 End If
             End Using
         Catch ex As Exception
-            BigMessageBox.Show(ex.Message, "Error Occurred", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions))
+            BigMessageBox.Show(ex.Message, "Error Occurred", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 0)
         End Try
     End Sub
     ''' <summary>

@@ -12,8 +12,6 @@ Public Class PrinterControl
     Private wrLock As New Object
     Private mThread As Threading.Thread
     Private mConnected As Boolean
-    Private mFlag1 As Boolean
-    Private mFlag2 As Boolean
 
     'Public Enums, Class Variables and Events
 

@@ -118,22 +118,22 @@ Public Class ZebraComm
     Public Function GetDeviceUniqueId() As String
         ' Serializing an empty DeviceIdResponse sends {"device.unique_id":null}, which asks the
         ' device for that value.
-        Dim reply2 As String = SendJSONSGD(JsonConvert.SerializeObject(New DeviceIdResponse))
-        If String.IsNullOrEmpty(reply2) Then
+        Dim reply As String = SendJSONSGD(JsonConvert.SerializeObject(New DeviceIdResponse))
+        If String.IsNullOrEmpty(reply) Then
             Return Nothing
         End If
         ' A reply that is not valid JSON makes DeserializeObject throw to the caller.
-        Dim uid As DeviceIdResponse = JsonConvert.DeserializeObject(Of DeviceIdResponse)(reply2)
+        Dim uid As DeviceIdResponse = JsonConvert.DeserializeObject(Of DeviceIdResponse)(reply)
         Return uid.UniqueId
     End Function
 
     Public Function RFIDLogEnable() As Boolean
 
-        Dim reply2 As String = SendJSONSGD(JsonConvert.SerializeObject(New RfidLogEnabledRequest(True)))
-        If String.IsNullOrEmpty(reply2) Then
+        Dim reply As String = SendJSONSGD(JsonConvert.SerializeObject(New RfidLogEnabledRequest(True)))
+        If String.IsNullOrEmpty(reply) Then
             Return False
         End If
-        Dim rfid As RfidLogEnabledRequest = JsonConvert.DeserializeObject(Of RfidLogEnabledRequest)(reply2)
+        Dim rfid As RfidLogEnabledRequest = JsonConvert.DeserializeObject(Of RfidLogEnabledRequest)(reply)
         Return (rfid.LogEnabled = "rfid.log.enabled")
 
     End Function
