@@ -286,7 +286,6 @@ Partial Public Class FrmMain
                         .TextAlignment = TileItemContentAlignment.MiddleCenter
                     }
 
-                    ' Add tiles to the inbound tile group
                     clickedTile.Elements.Add(descriptionElement)
                 End If
             Else
@@ -300,13 +299,12 @@ Partial Public Class FrmMain
                         If tile.Elements.Count > 1 Then
                             tile.Elements(1).Text = description + " " + mMachineCenter.InputQuantityUnit
                         Else
-                            ' Create new tile
+                            ' Add the missing description element
                             Dim descriptionElement As New TileItemElement() With {
                                 .Text = description + " " + mMachineCenter.InputQuantityUnit,
                                 .TextAlignment = TileItemContentAlignment.MiddleCenter
                             }
 
-                            ' Add tiles to the inbound tile group
                             tile.Elements.Add(descriptionElement)
 
                         End If

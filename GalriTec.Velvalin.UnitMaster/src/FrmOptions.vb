@@ -289,8 +289,8 @@ Public Class FrmOptions
 
             Using pingSender As New Ping
                 Dim pingResult As PingReply
-                ' Send blocks the UI thread for up to the 5000 ms timeout. Blank or unresolvable input
-                ' throws and is reported by the Catch.
+                ' Send blocks the UI thread for up to the 5000 ms timeout. Blank or unresolvable
+                ' input throws and is reported by the Catch.
                 pingResult = pingSender.Send(ipAddress.Trim(), 5000)
                 If pingResult.Status = IPStatus.Success Then
                     BigMessageBox.Show("Printer is Online and Accessible", "Ping Printer",

@@ -43,7 +43,8 @@ Public Class ZebraComm
     Private fGettingJSON As Boolean = False
 
     Public Sub New()
-        ' Synchronized: replies are queued on the connection's receive thread and taken on the caller's.
+        ' Synchronized: replies are queued on the connection's receive thread and taken on the
+        ' caller's.
         fReplyQueue = Collections.Queue.Synchronized(New Collections.Queue(20))
     End Sub
 
